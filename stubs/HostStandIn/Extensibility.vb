@@ -1,0 +1,19 @@
+' Stand-in for the host: the COM add-in interface through which the host connects an add-in.
+Namespace Extensibility
+
+    Public Enum ext_ConnectMode
+        ext_cm_AfterStartup = 0
+        ext_cm_Startup = 1
+    End Enum
+
+    Public Enum ext_DisconnectMode
+        ext_dm_HostShutdown = 0
+        ext_dm_UserClosed = 1
+    End Enum
+
+    Public Interface IDTExtensibility2
+        Sub OnConnection(ByVal Application As Object, ByVal ConnectMode As ext_ConnectMode, ByVal AddInInst As Object, ByRef custom As Array)
+        Sub OnDisconnection(ByVal RemoveMode As ext_DisconnectMode, ByRef custom As Array)
+    End Interface
+
+End Namespace

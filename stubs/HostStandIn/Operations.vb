@@ -1,0 +1,121 @@
+' Stand-in for the host: graphic objects, operations, selection sets and simulation solids.
+Imports System.Xml.Serialization
+
+Namespace Esprit
+
+    Public Class GraphicObject
+        Inherits HostItem
+        <XmlAttribute> Public Property Layer As String
+
+        <XmlIgnore> Public Overridable ReadOnly Property GraphicObjectType As EspritConstants.espGraphicObjectType
+            Get
+                Return EspritConstants.espGraphicObjectType.espUnknown
+            End Get
+        End Property
+    End Class
+
+    Public Class Operation
+        Inherits GraphicObject
+        <XmlAttribute> Public Property WorkCoordinateKey As String
+        <XmlAttribute> Public Property Suppress As Boolean
+        ''' <summary>Set when the operation's work coordinate changed and its tool path is out of date.</summary>
+        <XmlAttribute> Public Property NeedsRebuild As Boolean
+
+        Public Overrides ReadOnly Property GraphicObjectType As EspritConstants.espGraphicObjectType
+            Get
+                Return EspritConstants.espGraphicObjectType.espOperation
+            End Get
+        End Property
+
+        <XmlIgnore> Public Property WorkCoordinate As WorkCoordinate
+            Get
+                Return Document.WorkCoordinateItems.Find(Function(w) w.Key = WorkCoordinateKey)
+            End Get
+            Set(ByVal value As WorkCoordinate)
+                WorkCoordinateKey = value?.Key
+                NeedsRebuild = True
+            End Set
+        End Property
+
+        Public Function Rebuildable() As Boolean
+            Return NeedsRebuild AndAlso WorkCoordinate IsNot Nothing
+        End Function
+
+        Public Sub Rebuild()
+            NeedsRebuild = False
+        End Sub
+    End Class
+
+    Public Class SelectionSet
+        Inherits HostItem
+        <XmlArrayItem("Member")> Public Property MemberKeys As New List(Of String)
+        <XmlAttribute> Public Property AddCopiesToSelectionSet As Boolean
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return MemberKeys.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As GraphicObject
+            Get
+                Return Document.FindGraphic(MemberKeys(Index - 1))
+            End Get
+        End Property
+
+        Public Sub Add(ByVal Graphic As GraphicObject)
+            If Not MemberKeys.Contains(Graphic.Key) Then MemberKeys.Add(Graphic.Key)
+        End Sub
+
+        ''' <summary>
+        ''' Copies each operation of the set Copies times onto the work coordinate, on the active
+        ''' layer; the copies join the set when AddCopiesToSelectionSet is on.
+        ''' </summary>
+        Public Sub WorkCoordinate(ByVal Destination As WorkCoordinate, ByVal Copies As Integer)
+            For Each member As Operation In MemberKeys.Select(Function(k) Document.FindGraphic(k)).OfType(Of Operation)().ToList()
+                For copyIndex As Integer = 1 To Copies
+                    Dim copy As Operation = CType(member.Copy(), Operation)
+                    copy.Layer = Document.ActiveLayerName
+                    Document.Adopt(copy)
+                    copy.WorkCoordinate = Destination
+                    Document.OperationItems.Add(copy)
+                    If AddCopiesToSelectionSet Then MemberKeys.Add(copy.Key)
+                Next
+            Next
+        End Sub
+    End Class
+
+    Public Class SelectionSets
+        Inherits HostCollection(Of SelectionSet)
+        Friend Sub New(ByVal owner As IDualDocument, ByVal items As List(Of SelectionSet))
+            MyBase.New(owner, items)
+        End Sub
+
+        Public Function Add(ByVal Name As String) As SelectionSet
+            Return AddNew(New SelectionSet With {.Name = Name})
+        End Function
+    End Class
+
+    Public Class SimulationSolid
+        Inherits HostItem
+        <XmlAttribute> Public Property Type As EspritConstants.espSimSolidType
+        <XmlAttribute> Public Property Suppress As Boolean
+        ''' <summary>Where the solid stands: its own plane.</summary>
+        Public Property Placement As ESPPLANE
+    End Class
+
+    Public Class Simulation
+        Inherits HostCollection(Of SimulationSolid)
+        Friend Sub New(ByVal owner As IDualDocument, ByVal items As List(Of SimulationSolid))
+            MyBase.New(owner, items)
+        End Sub
+
+        ''' <summary>Adds a copy of a solid standing on the given plane.</summary>
+        Public Function Add(ByVal Solid As SimulationSolid, ByVal Placement As ESPPLANE) As SimulationSolid
+            Dim copy As SimulationSolid = CType(Solid.Copy(), SimulationSolid)
+            copy.Placement = Placement
+            Return AddNew(copy)
+        End Function
+    End Class
+
+End Namespace

@@ -1,0 +1,30 @@
+' Stand-in for the host's user: while it is in use, every modal dialog that opens is reported
+' (its title and message) and closed, as a user who reads it and presses OK.
+Imports System.Reflection
+
+Public Class DialogWatcher
+    Implements IDisposable
+
+    Private ReadOnly report As Action(Of String)
+    Private WithEvents timer As New Timer With {.Interval = 100}
+
+    Public Sub New(ByVal report As Action(Of String))
+        Me.report = report
+        timer.Start()
+    End Sub
+
+    Private Sub timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
+        For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal).ToList()
+            ' A message box draws its message itself; its form keeps the text in a field.
+            Dim messageField As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+            Dim message As String = If(messageField Is Nothing, "", CStr(messageField.GetValue(dialog)))
+            report("[dialog] " & dialog.Text & ": " & message.Replace(vbCrLf, " / "))
+            dialog.Close()
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
+
+End Class

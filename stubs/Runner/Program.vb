@@ -1,0 +1,72 @@
+' Stand-in for the host: the runner plays the host's part. It creates an add-in's Connect by ProgId
+' (the add-ins are installed beside it, where CreateObject finds them), connects it with a stand-in application, carries out the steps
+' named on its command line, prints the output window and disconnects the add-in.
+Imports Extensibility
+
+Public Module Program
+
+    Private Const Usage As String =
+        "Runner <ProgId> [step ...]" & vbLf &
+        "steps: open=<document.xml>  ui  command=<name>  save=<document.xml>  close"
+
+    Public Function Main(ByVal args() As String) As Integer
+        If args.Length < 1 Then
+            Console.Error.WriteLine(Usage)
+            Return 2
+        End If
+        Dim app As New Esprit.Application()
+        Dim addIn As IDTExtensibility2 = CType(CreateObject(args(0)), IDTExtensibility2)
+        addIn.OnConnection(app, ext_ConnectMode.ext_cm_AfterStartup, Nothing, Nothing)
+        Console.WriteLine("Connected " & args(0))
+        PrintCommands(app)
+
+        For Each [step] As String In args.Skip(1)
+            Dim parts() As String = [step].Split({"="c}, 2)
+            Dim value As String = If(parts.Length > 1, parts(1), Nothing)
+            Console.WriteLine("> " & [step])
+            Select Case parts(0)
+                Case "open" : app.OpenDocument(value)
+                Case "save" : app.Document.SaveAs(value)
+                Case "close" : app.CloseDocument()
+                Case "ui" : PrintStates(app)
+                Case "command"
+                    Dim command As EspritCommands.Command = app.AddIn.Commands.Find(Function(c) c.Name = value)
+                    Using New DialogWatcher(AddressOf Console.WriteLine)
+                        app.AddIn.Click(command)
+                    End Using
+                Case Else
+                    Console.Error.WriteLine(Usage)
+                    Return 2
+            End Select
+        Next
+
+        app.Quit()
+        addIn.OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, Nothing)
+        Console.WriteLine("Disconnected; commands left: " & app.AddIn.Commands.Count)
+        Console.WriteLine("Output window:")
+        For Each line As String In app.OutputWindow.Lines
+            Console.WriteLine("  " & line)
+        Next
+        Return 0
+    End Function
+
+    Private Sub PrintCommands(ByVal app As Esprit.Application)
+        For Each command As EspritCommands.Command In app.AddIn.Commands
+            Console.WriteLine("Command {0} ""{1}"" (cookie {2}, user id {3})", command.Id, command.Name, command.Cookie, command.UserId)
+        Next
+        For Each bar As Esprit.ToolBar In app.ToolBars
+            For Each control As Esprit.ToolBarControl In bar.Controls
+                Console.WriteLine("Toolbar ""{0}"": {1} ""{2}"" command {3}, bitmap {4}", bar.Name, control.Type, control.Caption, control.CommandID, control.SmallBitmap)
+            Next
+        Next
+    End Sub
+
+    Private Sub PrintStates(ByVal app As Esprit.Application)
+        For Each command As EspritCommands.Command In app.AddIn.Commands
+            Dim enabled, checked As Boolean
+            app.AddIn.QueryState(command, enabled, checked)
+            Console.WriteLine("  ""{0}"": enabled {1}, checked {2}", command.Name, enabled, checked)
+        Next
+    End Sub
+
+End Module
