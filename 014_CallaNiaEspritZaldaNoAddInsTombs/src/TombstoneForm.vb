@@ -343,20 +343,17 @@ Public Class TombstoneForm
                     ManualWC = (StandardWCValueFromDialogBox >= 54 AndAlso StandardWCValueFromDialogBox <= 59 AndAlso AdditionalWCValueFromDialogBox = 0)
                     ' A part keeps AllTrueWC true if it is manual or its additional number is
                     ' nonzero. Once false, the flag stays false. A part with both numbers 0 clears
-                    ' the flag, which leads to the error message below.
+                    ' the flag; mixed with such parts it leads to the error message below.
                     If (ManualWC = True) And (AllTrueWC = True) Then 'last condition satisfies if already true
                         AllTrueWC = True
                     Else
                         AllTrueWC = ((StandardWCValueFromDialogBox <> 0 AndAlso AdditionalWCValueFromDialogBox <> 0) OrElse (StandardWCValueFromDialogBox = 0 AndAlso AdditionalWCValueFromDialogBox <> 0)) AndAlso (AllTrueWC = True)
                     End If
 
-                    ' Same rule as AllTrueWC above. Both flags start True when the form is built,
+                    ' AllFalseWC stays true while every part has both numbers 0, which numbers the
+                    ' work coordinates automatically. Both flags start True when the form is built,
                     ' and nothing here sets them back, so a False lasts for the life of the form.
-                    If (ManualWC = True) And (AllFalseWC = True) Then 'last condition satisfies if already true
-                        AllFalseWC = True
-                    Else
-                        AllFalseWC = ((StandardWCValueFromDialogBox <> 0 AndAlso AdditionalWCValueFromDialogBox <> 0) OrElse (StandardWCValueFromDialogBox = 0 AndAlso AdditionalWCValueFromDialogBox <> 0)) AndAlso (AllFalseWC = True)
-                    End If
+                    AllFalseWC = (StandardWCValueFromDialogBox = 0 AndAlso AdditionalWCValueFromDialogBox = 0) AndAlso (AllFalseWC = True)
                 Next
             Next
         Next
