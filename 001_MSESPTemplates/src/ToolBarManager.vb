@@ -4,11 +4,11 @@ Imports EspApp = EspritConstants
 Imports EspMenu = EspritMenus
 
 Partial Public Class ToolBarManager
-    Protected _Application As Esp.Application
+    Protected _Application As Esprit.Application
     Protected WithEvents _AddIn As EspCmds.AddIn
-    Protected _Document As Esp.Document
-    Protected _Simulation As Esp.Simulation
-    Protected _ToolBar As Esp.ToolBar
+    Protected _Document As Esprit.Document
+    Protected _Simulation As Esprit.Simulation
+    Protected _ToolBar As Esprit.ToolBar
     Protected _ToolBarsSubMenu As EspMenu.Menu
     Protected _ToolBarMenuItem As EspMenu.MenuItem
 
@@ -22,7 +22,7 @@ Partial Public Class ToolBarManager
     ''' </summary>
     Public Overridable Sub Add(ByRef Command As ICommand)
         If (Not Command Is Nothing) Then
-            Dim toolBarControl As Esp.ToolBarControl
+            Dim toolBarControl As Esprit.ToolBarControl
             toolBarControl = _ToolBar.Add(EspApp.espToolBarControl.espToolBarButton, Command.Name, Command.CommandID)
             With toolBarControl
                 .ScreenTip = Command.ScreenTip
@@ -68,7 +68,7 @@ Partial Public Class ToolBarManager
         End While
 
     End Sub
-    Private Sub TryDeleteCommand(ByVal toolbarControl As Esp.ToolBarControl)
+    Private Sub TryDeleteCommand(ByVal toolbarControl As Esprit.ToolBarControl)
         If (toolbarControl.Type = EspApp.espToolBarControl.espToolBarButton) Then
             Try
                 _AddIn.DeleteCommand(toolbarControl.Command)
@@ -76,7 +76,7 @@ Partial Public Class ToolBarManager
             End Try
         End If
     End Sub
-    Private Function CountGreaterThanZero(ByVal toolbar As Esp.ToolBar) As Boolean
+    Private Function CountGreaterThanZero(ByVal toolbar As Esprit.ToolBar) As Boolean
         Dim greaterThanZero As Boolean
 
         Try

@@ -10,6 +10,8 @@ Namespace Esprit
 
     Public Class IDualApplication
         Public Event AfterDocumentOpen(ByVal FileName As String)
+        Public Event AfterNewDocumentOpen()
+        Public Event AfterTemplateOpen(ByVal FileName As String)
         Public Event AfterDocumentClose(ByVal ShuttingDown As Boolean)
         Public Event AfterToolBarReset(ByRef Name As String)
         Public Event BeforeShutdown()
@@ -21,6 +23,7 @@ Namespace Esprit
         Public Property Document As Document
         Public ReadOnly Property AddIn As New EspritCommands.AddIn()
         Public ReadOnly Property ToolBars As New ToolBars()
+        Public ReadOnly Property Menus As New EspritMenus.Menus()
         Public ReadOnly Property OutputWindow As New OutputWindow()
 
         ''' <summary>The host's licence query. This stand-in holds no licence: it always refuses.</summary>
@@ -32,6 +35,20 @@ Namespace Esprit
             If Document IsNot Nothing Then CloseDocument()
             Document = Esprit.Document.Load(FileName, CType(Me, Application))
             RaiseEvent AfterDocumentOpen(FileName)
+        End Sub
+
+        Public Sub NewDocument()
+            If Document IsNot Nothing Then CloseDocument()
+            Document = New Document With {.Application = CType(Me, Application)}
+            RaiseEvent AfterNewDocumentOpen()
+        End Sub
+
+        ''' <summary>A template opens as a new, unnamed document with the template's contents.</summary>
+        Public Sub OpenTemplate(ByVal FileName As String)
+            If Document IsNot Nothing Then CloseDocument()
+            Document = Esprit.Document.Load(FileName, CType(Me, Application))
+            Document.FileName = Nothing
+            RaiseEvent AfterTemplateOpen(FileName)
         End Sub
 
         Public Sub CloseDocument(Optional ByVal ShuttingDown As Boolean = False)

@@ -16,4 +16,17 @@ Namespace EspritConstants
         espToolBarSeparator = 1
     End Enum
 
+    Public Enum espToolBarPosition
+        espToolcbrPositionTop = 0
+        espToolcbrPositionBottom = 1
+        espToolcbrPositionLeft = 2
+        espToolcbrPositionRight = 3
+    End Enum
+
+    Public Enum espMenuItemType
+        espMenuCommand = 0
+        espMenuSeparator = 1
+        espMenuSubMenu = 2
+    End Enum
+
 End Namespace

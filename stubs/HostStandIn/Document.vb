@@ -74,9 +74,13 @@ Namespace Esprit
             End Get
         End Property
 
+        Private _simulation As Simulation
+
+        ''' <summary>The document's one simulation, which raises the simulation's events.</summary>
         <XmlIgnore> Public ReadOnly Property Simulation As Simulation
             Get
-                Return New Simulation(Me, SolidItems)
+                If _simulation Is Nothing Then _simulation = New Simulation(Me, SolidItems)
+                Return _simulation
             End Get
         End Property
 

@@ -106,8 +106,17 @@ Namespace Esprit
 
     Public Class Simulation
         Inherits HostCollection(Of SimulationSolid)
+        Public Event OnSimulationStart()
+        Public Event OnSimulationEnd()
+
         Friend Sub New(ByVal owner As IDualDocument, ByVal items As List(Of SimulationSolid))
             MyBase.New(owner, items)
+        End Sub
+
+        ''' <summary>What the host does when the user runs the simulation: start, then end.</summary>
+        Public Sub Run()
+            RaiseEvent OnSimulationStart()
+            RaiseEvent OnSimulationEnd()
         End Sub
 
         ''' <summary>Adds a copy of a solid standing on the given plane.</summary>

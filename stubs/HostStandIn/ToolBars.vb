@@ -26,6 +26,12 @@ Namespace Esprit
             Return bar
         End Function
 
+        Public Function Add(ByVal Name As String) As ToolBar
+            Dim bar As New ToolBar With {.Name = Name}
+            bars.Add(bar)
+            Return bar
+        End Function
+
         Public Function GetEnumerator() As IEnumerator(Of ToolBar) Implements IEnumerable(Of ToolBar).GetEnumerator
             Return bars.GetEnumerator()
         End Function
@@ -39,10 +45,25 @@ Namespace Esprit
         Public Property Number As Integer
         Public Property Name As String
         Public Property Visible As Boolean = True
+        Public Property DockPosition As EspritConstants.espToolBarPosition
         Public ReadOnly Property Controls As New List(Of ToolBarControl)
 
-        Public Function Add(ByVal Type As EspritConstants.espToolBarControl, ByVal Caption As String, ByVal CommandID As Integer, Optional ByVal Position As Integer = -1) As ToolBarControl
-            Dim control As New ToolBarControl With {.Type = Type, .Caption = Caption, .CommandID = CommandID}
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Controls.Count
+            End Get
+        End Property
+
+        Public Sub Dock(ByVal Position As EspritConstants.espToolBarPosition)
+            DockPosition = Position
+        End Sub
+
+        Public Sub Remove(ByVal Index As Integer)
+            Controls.RemoveAt(Index - 1)
+        End Sub
+
+        Public Function Add(ByVal Type As EspritConstants.espToolBarControl, ByVal Caption As String, ByVal Command As Integer, Optional ByVal Position As Integer = -1) As ToolBarControl
+            Dim control As New ToolBarControl With {.Type = Type, .Caption = Caption, .Command = Command}
             Insert(control, Position)
             Return control
         End Function
@@ -63,7 +84,8 @@ Namespace Esprit
     Public Class ToolBarControl
         Public Property Type As EspritConstants.espToolBarControl
         Public Property Caption As String
-        Public Property CommandID As Integer
+        Public Property Command As Integer
+        Public Property Enabled As Boolean = True
         Public Property HelpString As String
         Public Property ScreenTip As String
         Public Property SmallBitmap As String

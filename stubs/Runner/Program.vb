@@ -56,7 +56,7 @@ Public Module Program
         Next
         For Each bar As Esprit.ToolBar In app.ToolBars
             For Each control As Esprit.ToolBarControl In bar.Controls
-                Console.WriteLine("Toolbar ""{0}"": {1} ""{2}"" command {3}, bitmap {4}", bar.Name, control.Type, control.Caption, control.CommandID, control.SmallBitmap)
+                Console.WriteLine("Toolbar ""{0}"": {1} ""{2}"" command {3}, bitmap {4}", bar.Name, control.Type, control.Caption, control.Command, control.SmallBitmap)
             Next
         Next
     End Sub

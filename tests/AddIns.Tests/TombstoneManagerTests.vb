@@ -9,7 +9,7 @@ Public Class TombstoneManagerTests
         Dim host As New Host("TombstoneManagerPRIRODEX.Connect")
         Assert.Equal({"Tombstone Manager", "Undo Tombstone"}, host.App.AddIn.Commands.Select(Function(c) c.Name))
         Dim buttons As List(Of Esprit.ToolBarControl) = host.App.ToolBars.Item(23).Controls
-        Assert.Equal(host.App.AddIn.Commands.Select(Function(c) c.Id), buttons.Select(Function(b) b.CommandID))
+        Assert.Equal(host.App.AddIn.Commands.Select(Function(c) c.Id), buttons.Select(Function(b) b.Command))
         Assert.All(buttons, Sub(b) Assert.True(File.Exists(b.SmallBitmap)))
         Assert.False(host.Enabled("Tombstone Manager"))
 
