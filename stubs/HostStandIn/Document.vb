@@ -37,6 +37,11 @@ Namespace Esprit
         <XmlArray("Operations"), XmlArrayItem("Operation")> Public Property OperationItems As New List(Of Operation)
         <XmlArray("SelectionSets"), XmlArrayItem("SelectionSet")> Public Property SelectionSetItems As New List(Of SelectionSet)
         <XmlArray("Simulation"), XmlArrayItem("Solid")> Public Property SolidItems As New List(Of SimulationSolid)
+        Public Property LatheMachineSetup As New LatheMachineSetup()
+        Public Property MillMachineSetup As New MillMachineSetup()
+        <XmlAttribute> Public Property MachiningType As EspritConstants.espMachiningType
+        <XmlAttribute> Public Property MachiningMode As EspritConstants.espMachiningMode
+        <XmlIgnore> Public Property Saved As Boolean
         <XmlAttribute> Public Property ActiveLayerName As String
         <XmlAttribute> Public Property ActivePlaneName As String
         <XmlAttribute> Public Property LastKey As Integer

@@ -6,7 +6,7 @@ Imports Extensibility
 Public Module Program
 
     Private Const Usage As String =
-        "Runner <ProgId> [step ...]" & vbLf &
+        "Runner <ProgId> [data=<host data folder>] [step ...]" & vbLf &
         "steps: open=<document.xml>  ui  command=<name>  save=<document.xml>  close"
 
     Public Function Main(ByVal args() As String) As Integer
@@ -15,12 +15,14 @@ Public Module Program
             Return 2
         End If
         Dim app As New Esprit.Application()
+        Dim settings As IEnumerable(Of String) = args.Skip(1).Where(Function(a) a.StartsWith("data="))
+        If settings.Any() Then Esprit.Application.DataFolder = settings.Last().Substring(5)
         Dim addIn As IDTExtensibility2 = CType(CreateObject(args(0)), IDTExtensibility2)
         addIn.OnConnection(app, ext_ConnectMode.ext_cm_AfterStartup, Nothing, Nothing)
         Console.WriteLine("Connected " & args(0))
         PrintCommands(app)
 
-        For Each [step] As String In args.Skip(1)
+        For Each [step] As String In args.Skip(1).Except(settings)
             Dim parts() As String = [step].Split({"="c}, 2)
             Dim value As String = If(parts.Length > 1, parts(1), Nothing)
             Console.WriteLine("> " & [step])

@@ -110,6 +110,9 @@ Public NotInheritable Class Connect
 
     Private JalvaVel As MachineSetupChecker
 
+    ''' <summary>The brand's machine data of the open document's machine setups folder.</summary>
+    Friend Shared ZaldaNoMachineDataManager As ZaldaNoApplications.ZaldaNoMachineDataManager
+
 #Region "Connection Manager Event Handlers"
 
     Private Sub _ConnectionManager_AddInConnect(ByVal espritApplication As Esprit.Application) Handles _ConnectionManager.AddInConnect
@@ -121,7 +124,8 @@ Public NotInheritable Class Connect
 
     Private Sub _ConnectionManager_AddInDisconnect() Handles _ConnectionManager.AddInDisconnect
 
-        JalvaVel.OnDisconnect()
+        ' No checker was made when no document had the brand's machine data.
+        If JalvaVel IsNot Nothing Then JalvaVel.OnDisconnect()
         JalvaVel = Nothing
         ZaldaNoMachineDataManager = Nothing
 

@@ -1,5 +1,4 @@
 Imports System.Diagnostics.CodeAnalysis
-Imports Esprit = ESPRIT
 Imports EspritAnnex = CallaNia.AnnexLibraries.EspritAnnex
 Imports System.Runtime.InteropServices
 Imports System.Reflection

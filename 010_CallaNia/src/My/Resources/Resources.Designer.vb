@@ -65,7 +65,7 @@ Namespace My.Resources
         End Property
         
         '''<summary>
-        '''  Looks up a localized string similar to Data.
+        '''  Looks up a localized string similar to Data folder = {0}.
         '''</summary>
         Friend ReadOnly Property DataFolder() As String
             Get

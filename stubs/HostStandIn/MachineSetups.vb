@@ -1,0 +1,164 @@
+' Stand-in for the host: the lathe and mill machine setups of a document.
+Imports System.IO
+Imports System.Xml.Serialization
+
+Namespace Esprit
+
+    ''' <summary>A list that the host numbers from 1.</summary>
+    Public Class OneBased(Of T)
+        Implements IEnumerable(Of T)
+        Private ReadOnly items As List(Of T)
+
+        Friend Sub New(ByVal items As List(Of T))
+            Me.items = items
+        End Sub
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return items.Count
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As T
+            Get
+                Return items(Index - 1)
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
+            Return items.GetEnumerator()
+        End Function
+
+        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return GetEnumerator()
+        End Function
+    End Class
+
+    ''' <summary>What lathe and mill machine setups have in common.</summary>
+    Public MustInherit Class MachineSetup
+        <XmlAttribute> Public Property MachineName As String = ""
+        <XmlAttribute> Public Property ProgramName As String = ""
+        <XmlAttribute> Public Property RTCPCoordinateMode As EspritConstants.espRTCPCoordinateMode
+        <XmlAttribute> Public Property AxialFeedrateMode As EspritConstants.espAxialFeedrateMode
+        <XmlAttribute> Public Property RotaryRetractPosition As EspritConstants.espRotaryRetractPosition
+        <XmlAttribute> Public Property RotaryClearance As Double
+        <XmlAttribute> Public Property CustomSettingStr1 As String = ""
+        <XmlAttribute> Public Property CustomSettingStr2 As String = ""
+        <XmlAttribute> Public Property CustomSettingStr3 As String = ""
+        <XmlAttribute> Public Property CustomSettingStr4 As String = ""
+        <XmlAttribute> Public Property CustomSettingStr5 As String = ""
+        <XmlAttribute> Public Property CustomSettingStr6 As String = ""
+        <XmlAttribute> Public Property CustomSettingStr7 As String = ""
+        <XmlAttribute> Public Property CustomSettingStr8 As String = ""
+        <XmlAttribute> Public Property CustomSettingStr9 As String = ""
+        <XmlAttribute> Public Property CustomSettingStr10 As String = ""
+        <XmlAttribute> Public Property CustomSetting1 As Double
+        <XmlAttribute> Public Property CustomSetting2 As Double
+        <XmlAttribute> Public Property CustomSetting3 As Double
+        <XmlAttribute> Public Property CustomSetting4 As Double
+        <XmlAttribute> Public Property CustomSetting5 As Double
+        <XmlAttribute> Public Property CustomSetting6 As Double
+        <XmlAttribute> Public Property CustomSetting7 As Double
+        <XmlAttribute> Public Property CustomSetting8 As Double
+        <XmlAttribute> Public Property CustomSetting9 As Double
+        <XmlAttribute> Public Property CustomSetting10 As Double
+        <XmlAttribute> Public Property CustomSetting11 As Double
+        <XmlAttribute> Public Property CustomSetting12 As Double
+        <XmlAttribute> Public Property CustomSetting13 As Double
+        <XmlAttribute> Public Property CustomSetting14 As Double
+        <XmlAttribute> Public Property CustomSetting15 As Double
+        <XmlAttribute> Public Property CustomSetting16 As Double
+        <XmlAttribute> Public Property CustomSetting17 As Double
+        <XmlAttribute> Public Property CustomSetting18 As Double
+        <XmlAttribute> Public Property CustomSetting19 As Double
+        <XmlAttribute> Public Property CustomSetting20 As Double
+        Public Property CustomProperties As New EspritProperties.CustomProperties()
+
+        ''' <summary>
+        ''' Reads a setup file (this stand-in's XML form of a setup of the same kind) into this
+        ''' setup; a file of the other kind throws.
+        ''' </summary>
+        Public Sub Open(ByVal FileName As String)
+            Dim setup As Object
+            Using stream As FileStream = File.OpenRead(FileName)
+                setup = New XmlSerializer(Me.GetType()).Deserialize(stream)
+            End Using
+            For Each member As Reflection.PropertyInfo In Me.GetType().GetProperties().Where(Function(p) p.CanWrite)
+                member.SetValue(Me, member.GetValue(setup))
+            Next
+        End Sub
+    End Class
+
+    <XmlRoot("LatheMachineSetup")>
+    Public Class LatheMachineSetup
+        Inherits MachineSetup
+        <XmlArray("Spindles"), XmlArrayItem("Spindle")> Public Property SpindleItems As New List(Of Spindle)
+        <XmlArray("Turrets"), XmlArrayItem("Turret")> Public Property TurretItems As New List(Of Turret)
+
+        <XmlIgnore> Public ReadOnly Property Spindles As OneBased(Of Spindle)
+            Get
+                Return New OneBased(Of Spindle)(SpindleItems)
+            End Get
+        End Property
+
+        <XmlIgnore> Public ReadOnly Property Turrets As OneBased(Of Turret)
+            Get
+                Return New OneBased(Of Turret)(TurretItems)
+            End Get
+        End Property
+    End Class
+
+    Public Class Spindle
+        <XmlAttribute> Public Property Number As Integer
+        <XmlAttribute> Public Property CAxisDirection As EspritConstants.espCAxisDirection
+        <XmlAttribute> Public Property ChuckLength As Double
+        <XmlAttribute> Public Property JawLength As Double
+    End Class
+
+    Public Class Turret
+        <XmlAttribute> Public Property Number As Integer
+        <XmlAttribute> Public Property TurretID As Integer
+        <XmlAttribute> Public Property Mode As EspritConstants.espRadialValueMode
+        <XmlArray("Stations"), XmlArrayItem("Station")> Public Property StationItems As New List(Of Station)
+
+        <XmlIgnore> Public ReadOnly Property Stations As OneBased(Of Station)
+            Get
+                Return New OneBased(Of Station)(StationItems)
+            End Get
+        End Property
+    End Class
+
+    Public Class Station
+        <XmlAttribute> Public Property StationID As Integer
+        <XmlAttribute> Public Property ToolPositionX As Double
+        <XmlAttribute> Public Property ToolPositionY As Double
+        <XmlAttribute> Public Property ToolPositionZ As Double
+    End Class
+
+    <XmlRoot("MillMachineSetup")>
+    Public Class MillMachineSetup
+        Inherits MachineSetup
+        Public Property CustomMachineDefinition As New CustomMachine()
+        Public Property CustomTableDefinition As New CustomTable()
+    End Class
+
+    Public Class CustomMachine
+    End Class
+
+    Public Class CustomTable
+        <XmlArray("Axes"), XmlArrayItem("Axis")> Public Property CustomMachineAxes As New CustomMachineAxes()
+    End Class
+
+    Public Class CustomMachineAxes
+        Inherits List(Of CustomMachineAxis)
+    End Class
+
+    Public Class CustomMachineAxis
+        <XmlAttribute> Public Property Label As String
+        <XmlAttribute> Public Property Type As EspritConstants.espMachineAxisType
+        <XmlAttribute> Public Property Ux As Double
+        <XmlAttribute> Public Property Uy As Double
+        <XmlAttribute> Public Property Uz As Double
+    End Class
+
+End Namespace
