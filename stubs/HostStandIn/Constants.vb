@@ -54,6 +54,13 @@ Namespace EspritConstants
         espCCW_Positive = 1
     End Enum
 
+    Public Enum espSpindleOrientation
+        espSpindleLeftZPlus = 0
+        espSpindleLeftZMinus = 1
+        espSpindleRightZPlus = 2
+        espSpindleRightZMinus = 3
+    End Enum
+
     Public Enum espRadialValueMode
         espRadial = 0
         espDiametral = 1

@@ -89,9 +89,16 @@ Namespace Esprit
         End Sub
     End Class
 
+    Public Interface ILatheMachineSetup
+        ''' <summary>Length of the part's stock along the spindle axis.</summary>
+        Property PartStockLength As Double
+    End Interface
+
     <XmlRoot("LatheMachineSetup")>
     Public Class LatheMachineSetup
         Inherits MachineSetup
+        Implements ILatheMachineSetup
+        <XmlAttribute> Public Property PartStockLength As Double Implements ILatheMachineSetup.PartStockLength
         <XmlArray("Spindles"), XmlArrayItem("Spindle")> Public Property SpindleItems As New List(Of Spindle)
         <XmlArray("Turrets"), XmlArrayItem("Turret")> Public Property TurretItems As New List(Of Turret)
 
@@ -110,6 +117,9 @@ Namespace Esprit
 
     Public Class Spindle
         <XmlAttribute> Public Property Number As Integer
+        <XmlAttribute> Public Property Name As String
+        ''' <summary>Where the spindle stands and which way its Z axis points.</summary>
+        <XmlAttribute> Public Property Orientation As EspritConstants.espSpindleOrientation
         <XmlAttribute> Public Property CAxisDirection As EspritConstants.espCAxisDirection
         <XmlAttribute> Public Property ChuckLength As Double
         <XmlAttribute> Public Property JawLength As Double

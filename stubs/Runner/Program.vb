@@ -22,7 +22,7 @@ Public Module Program
         Console.WriteLine("Connected " & args(0))
         PrintCommands(app)
 
-        For Each [step] As String In args.Skip(1).Except(settings)
+        For Each [step] As String In args.Skip(1).Where(Function(a) Not a.StartsWith("data="))
             Dim parts() As String = [step].Split({"="c}, 2)
             Dim value As String = If(parts.Length > 1, parts(1), Nothing)
             Console.WriteLine("> " & [step])
