@@ -42,6 +42,7 @@ Namespace Esprit
         Public ReadOnly Property Menus As New EspritMenus.Menus()
         Public ReadOnly Property OutputWindow As New OutputWindow()
         Public ReadOnly Property Configuration As New Configuration()
+        Public ReadOnly Property TechnologyUtility As New EspritTechnology.TechnologyUtility()
 
         ''' <summary>The host's licence query. This stand-in holds no licence: it always refuses.</summary>
         Public Function IsLicensed(ByVal Bit As Integer) As Boolean

@@ -25,13 +25,33 @@ Namespace EspritConstants
 
     Public Enum espMachiningType
         espMilling = 0
+        espMill = 0
         espMillMulti = 1
         espTurning = 2
     End Enum
 
     Public Enum espMachiningMode
         espMilling = 0
+        espMillMode = 0
         espTurning = 1
+        espLatheMode = 1
+        espMillTurnMode = 2
+        espWireMode = 3
+        espMillMoldMode = 4
+    End Enum
+
+    Public Enum espTechnologyCodeType
+        espTechnologyText = 0
+        espTechnologyInteger = 1
+        espTechnologyDouble = 2
+        espTechnologyEnumeration = 3
+        espTechnologyBoolean = 4
+        espTechnologyCheckBox = 5
+    End Enum
+
+    Public Enum espFeedUnit
+        espFPM = 0
+        espFPR = 1
     End Enum
 
     Public Enum espRTCPCoordinateMode
@@ -70,6 +90,8 @@ Namespace EspritConstants
     Public Enum espMachineAxisType
         espLinearAxis = 0
         espRotationAxis = 1
+        espRotaryAxis = 1
+        espCAxis = 2
     End Enum
 
     Public Enum espMenuItemType

@@ -19,6 +19,13 @@ Namespace Esprit
             For Each item As HostItem In doc.AllItems()
                 doc.Adopt(item)
             Next
+            Dim children As IEnumerable(Of Operation) = doc.OperationItems.SelectMany(Function(o) o.Children)
+            Do While children.Any()
+                For Each child As Operation In children
+                    doc.Adopt(child)
+                Next
+                children = children.SelectMany(Function(o) o.Children).ToList()
+            Loop
             Return doc
         End Function
 
@@ -67,11 +74,33 @@ Namespace Esprit
             End Get
         End Property
 
-        <XmlIgnore> Public ReadOnly Property Operations As HostCollection(Of Operation)
+        Public Event OnMachineModeChange(ByVal machineMode As EspritConstants.espMachiningMode)
+
+        Private _operations As Operations
+
+        <XmlIgnore> Public ReadOnly Property Operations As Operations
             Get
-                Return New HostCollection(Of Operation)(Me, OperationItems)
+                If _operations Is Nothing Then _operations = New Operations(Me, OperationItems)
+                Return _operations
             End Get
         End Property
+
+        <XmlIgnore> Public ReadOnly Property Group As New Group()
+
+        ''' <summary>What the host does when the user switches the machining mode.</summary>
+        Public Sub ChangeMachineMode(ByVal mode As EspritConstants.espMachiningMode)
+            MachiningMode = mode
+            RaiseEvent OnMachineModeChange(mode)
+        End Sub
+
+        ''' <summary>The axes of the machine setups' turrets, spindles, tailstock, steady rests and table.</summary>
+        Friend Function MachineAxes() As IEnumerable(Of CustomMachineAxis)
+            Dim owners As New List(Of MachineAxesOwner) From {MillMachineSetup.CustomTableDefinition, MillMachineSetup.CustomTurretDefinition, LatheMachineSetup.Tailstock}
+            owners.AddRange(LatheMachineSetup.TurretItems.Select(Function(t) t.CustomTurretDefinition))
+            owners.AddRange(LatheMachineSetup.SpindleItems.Select(Function(s) s.CustomSpindleDefinition))
+            owners.AddRange(LatheMachineSetup.SteadyRestItems)
+            Return owners.Where(Function(o) o IsNot Nothing).SelectMany(Function(o) o.CustomMachineAxes)
+        End Function
 
         <XmlIgnore> Public ReadOnly Property SelectionSets As SelectionSets
             Get

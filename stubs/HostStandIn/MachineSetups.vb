@@ -36,6 +36,13 @@ Namespace Esprit
 
     ''' <summary>What lathe and mill machine setups have in common.</summary>
     Public MustInherit Class MachineSetup
+        Public Event OnModify()
+
+        ''' <summary>What the host does when the user has edited the machine setup.</summary>
+        Public Sub Modify()
+            RaiseEvent OnModify()
+        End Sub
+
         <XmlAttribute> Public Property MachineName As String = ""
         <XmlAttribute> Public Property ProgramName As String = ""
         <XmlAttribute> Public Property RTCPCoordinateMode As EspritConstants.espRTCPCoordinateMode
@@ -92,6 +99,15 @@ Namespace Esprit
     Public Interface ILatheMachineSetup
         ''' <summary>Length of the part's stock along the spindle axis.</summary>
         Property PartStockLength As Double
+        ReadOnly Property Turrets As OneBased(Of Turret)
+        ReadOnly Property Spindles As OneBased(Of Spindle)
+        ReadOnly Property Tailstock As Tailstock
+        ReadOnly Property SteadyRests As OneBased(Of SteadyRest)
+    End Interface
+
+    Public Interface IMillMachineSetup
+        ReadOnly Property CustomTableDefinition As CustomTable
+        ReadOnly Property CustomTurretDefinition As CustomTurret
     End Interface
 
     <XmlRoot("LatheMachineSetup")>
@@ -101,18 +117,47 @@ Namespace Esprit
         <XmlAttribute> Public Property PartStockLength As Double Implements ILatheMachineSetup.PartStockLength
         <XmlArray("Spindles"), XmlArrayItem("Spindle")> Public Property SpindleItems As New List(Of Spindle)
         <XmlArray("Turrets"), XmlArrayItem("Turret")> Public Property TurretItems As New List(Of Turret)
+        <XmlArray("SteadyRests"), XmlArrayItem("SteadyRest")> Public Property SteadyRestItems As New List(Of SteadyRest)
+        Public Property Tailstock As Tailstock Implements ILatheMachineSetup.Tailstock
 
-        <XmlIgnore> Public ReadOnly Property Spindles As OneBased(Of Spindle)
+        <XmlIgnore> Public ReadOnly Property Spindles As OneBased(Of Spindle) Implements ILatheMachineSetup.Spindles
             Get
                 Return New OneBased(Of Spindle)(SpindleItems)
             End Get
         End Property
 
-        <XmlIgnore> Public ReadOnly Property Turrets As OneBased(Of Turret)
+        <XmlIgnore> Public ReadOnly Property Turrets As OneBased(Of Turret) Implements ILatheMachineSetup.Turrets
             Get
                 Return New OneBased(Of Turret)(TurretItems)
             End Get
         End Property
+
+        <XmlIgnore> Public ReadOnly Property SteadyRests As OneBased(Of SteadyRest) Implements ILatheMachineSetup.SteadyRests
+            Get
+                Return New OneBased(Of SteadyRest)(SteadyRestItems)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>A part of the machine that carries axes.</summary>
+    Public MustInherit Class MachineAxesOwner
+        <XmlArray("Axes"), XmlArrayItem("Axis")> Public Property CustomMachineAxes As New CustomMachineAxes()
+    End Class
+
+    Public Class CustomTurret
+        Inherits MachineAxesOwner
+    End Class
+
+    Public Class CustomSpindle
+        Inherits MachineAxesOwner
+    End Class
+
+    Public Class Tailstock
+        Inherits MachineAxesOwner
+    End Class
+
+    Public Class SteadyRest
+        Inherits MachineAxesOwner
     End Class
 
     Public Class Spindle
@@ -123,12 +168,14 @@ Namespace Esprit
         <XmlAttribute> Public Property CAxisDirection As EspritConstants.espCAxisDirection
         <XmlAttribute> Public Property ChuckLength As Double
         <XmlAttribute> Public Property JawLength As Double
+        Public Property CustomSpindleDefinition As New CustomSpindle()
     End Class
 
     Public Class Turret
         <XmlAttribute> Public Property Number As Integer
         <XmlAttribute> Public Property TurretID As Integer
         <XmlAttribute> Public Property Mode As EspritConstants.espRadialValueMode
+        Public Property CustomTurretDefinition As New CustomTurret()
         <XmlArray("Stations"), XmlArrayItem("Station")> Public Property StationItems As New List(Of Station)
 
         <XmlIgnore> Public ReadOnly Property Stations As OneBased(Of Station)
@@ -148,24 +195,36 @@ Namespace Esprit
     <XmlRoot("MillMachineSetup")>
     Public Class MillMachineSetup
         Inherits MachineSetup
+        Implements IMillMachineSetup
         Public Property CustomMachineDefinition As New CustomMachine()
-        Public Property CustomTableDefinition As New CustomTable()
+        Public Property CustomTableDefinition As New CustomTable() Implements IMillMachineSetup.CustomTableDefinition
+        Public Property CustomTurretDefinition As New CustomTurret() Implements IMillMachineSetup.CustomTurretDefinition
     End Class
 
     Public Class CustomMachine
     End Class
 
     Public Class CustomTable
-        <XmlArray("Axes"), XmlArrayItem("Axis")> Public Property CustomMachineAxes As New CustomMachineAxes()
+        Inherits MachineAxesOwner
     End Class
+
+    Public Interface ICustomMachineAxes
+        Inherits IEnumerable(Of CustomMachineAxis)
+    End Interface
 
     Public Class CustomMachineAxes
         Inherits List(Of CustomMachineAxis)
+        Implements ICustomMachineAxes
     End Class
 
+    Public Interface ICustomMachineAxis
+        ReadOnly Property Type As EspritConstants.espMachineAxisType
+    End Interface
+
     Public Class CustomMachineAxis
+        Implements ICustomMachineAxis
         <XmlAttribute> Public Property Label As String
-        <XmlAttribute> Public Property Type As EspritConstants.espMachineAxisType
+        <XmlAttribute> Public Property Type As EspritConstants.espMachineAxisType Implements ICustomMachineAxis.Type
         <XmlAttribute> Public Property Ux As Double
         <XmlAttribute> Public Property Uy As Double
         <XmlAttribute> Public Property Uz As Double

@@ -14,8 +14,19 @@ Namespace Esprit
         End Property
     End Class
 
+    Public Interface IOperation
+        ReadOnly Property Technology As Object
+    End Interface
+
     Public Class Operation
         Inherits GraphicObject
+        Implements IOperation
+        <XmlElement("Technology", GetType(EspritTechnology.Technology)), XmlElement("DrillTechnology", GetType(EspritTechnology.ITechDrill))>
+        Public Property OperationTechnology As EspritTechnology.Technology
+        ''' <summary>The operations this one is made of.</summary>
+        <XmlElement("Operation")> Public Property Children As New List(Of Operation)
+        ''' <summary>Labels of the machine's rotary axes that the operation moves.</summary>
+        <XmlAttribute> Public Property RotaryAxes As String = ""
         <XmlAttribute> Public Property WorkCoordinateKey As String
         <XmlAttribute> Public Property Suppress As Boolean
         ''' <summary>Set when the operation's work coordinate changed and its tool path is out of date.</summary>
@@ -37,6 +48,27 @@ Namespace Esprit
             End Set
         End Property
 
+        <XmlIgnore> Public ReadOnly Property Technology As Object Implements IOperation.Technology
+            Get
+                Return OperationTechnology
+            End Get
+        End Property
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Children.Count
+            End Get
+        End Property
+
+        Public Function Item(ByVal Index As Integer) As Operation
+            Return Children(Index - 1)
+        End Function
+
+        Public Function GetRotaryAxes() As IEnumerable(Of CustomMachineAxis)
+            Dim labels() As String = RotaryAxes.Split({" "c, ","c}, StringSplitOptions.RemoveEmptyEntries)
+            Return Document.MachineAxes().Where(Function(a) labels.Contains(a.Label)).ToList()
+        End Function
+
         Public Function Rebuildable() As Boolean
             Return NeedsRebuild AndAlso WorkCoordinate IsNot Nothing
         End Function
@@ -44,6 +76,46 @@ Namespace Esprit
         Public Sub Rebuild()
             NeedsRebuild = False
         End Sub
+    End Class
+
+    ''' <summary>The operations of a document, which the host posts to a CL file.</summary>
+    Public Class Operations
+        Inherits HostCollection(Of Operation)
+        Public Event BeforeClfileOutput(ByVal Operation As Object)
+        Public Event AfterClfileOutput(ByVal Operation As Object)
+
+        Friend Sub New(ByVal owner As IDualDocument, ByVal items As List(Of Operation))
+            MyBase.New(owner, items)
+        End Sub
+
+        ''' <summary>Writes each operation with the CL codes of its technology, as they are at its output.</summary>
+        Public Function OutputClfile() As String
+            Dim clfile As New Text.StringBuilder()
+            For Each operation As Operation In Me
+                RaiseEvent BeforeClfileOutput(operation)
+                clfile.AppendLine("OPERATION " & operation.Name)
+                For Each parameter As EspritTechnology.Parameter In operation.OperationTechnology
+                    clfile.AppendLine(String.Format("  {0} {1} = {2}", parameter.ClCode, parameter.Name, parameter.Text))
+                Next
+                RaiseEvent AfterClfileOutput(operation)
+            Next
+            Return clfile.ToString()
+        End Function
+    End Class
+
+    ''' <summary>The graphic objects the user has selected.</summary>
+    Public Class Group
+        Public ReadOnly Property Items As New List(Of GraphicObject)
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Items.Count
+            End Get
+        End Property
+
+        Public Function Item(ByVal Index As Integer) As GraphicObject
+            Return Items(Index - 1)
+        End Function
     End Class
 
     Public Class SelectionSet

@@ -7,7 +7,8 @@ Public Module Program
 
     Private Const Usage As String =
         "Runner <ProgId> [data=<host data folder>] [step ...]" & vbLf &
-        "steps: open=<document.xml>  ui  command=<name>  save=<document.xml>  close"
+        "steps: open=<document.xml>  ui  command=<name>  save=<document.xml>  close" & vbLf &
+        "       mode=<espMachiningMode>  modify=lathe|mill  output (CL file)  edit=<operation> (technology page)"
 
     Public Function Main(ByVal args() As String) As Integer
         If args.Length < 1 Then
@@ -31,6 +32,10 @@ Public Module Program
                 Case "save" : app.Document.SaveAs(value)
                 Case "close" : app.CloseDocument()
                 Case "ui" : PrintStates(app)
+                Case "mode" : app.Document.ChangeMachineMode(CType([Enum].Parse(GetType(EspritConstants.espMachiningMode), value), EspritConstants.espMachiningMode))
+                Case "modify" : If value = "mill" Then app.Document.MillMachineSetup.Modify() Else app.Document.LatheMachineSetup.Modify()
+                Case "output" : Console.Write(app.Document.Operations.OutputClfile())
+                Case "edit" : PrintPage(app, app.Document.Operations(value))
                 Case "command"
                     Dim command As EspritCommands.Command = app.AddIn.Commands.Find(Function(c) c.Name = value)
                     Using New DialogWatcher(AddressOf Console.WriteLine)
@@ -59,6 +64,18 @@ Public Module Program
         For Each bar As Esprit.ToolBar In app.ToolBars
             For Each control As Esprit.ToolBarControl In bar.Controls
                 Console.WriteLine("Toolbar ""{0}"": {1} ""{2}"" command {3}, bitmap {4}", bar.Name, control.Type, control.Caption, control.Command, control.SmallBitmap)
+            Next
+        Next
+    End Sub
+
+    ' Opens the operation's technology page, as the user does by editing the operation.
+    Private Sub PrintPage(ByVal app As Esprit.Application, ByVal operation As Esprit.Operation)
+        app.Document.Group.Items.Clear()
+        app.Document.Group.Items.Add(operation)
+        For Each group As Esprit.TechPageGUI.Group In app.TechnologyUtility.Edit(operation.OperationTechnology).Groups
+            Console.WriteLine("  page group ""{0}""", group.Caption)
+            For Each subGroup As Esprit.TechPageGUI.SubGroup In group.SubGroups
+                Console.WriteLine("    ""{0}"": {1}", subGroup.Caption, String.Join(", ", subGroup.Fields.Select(Function(f) f.Name & " (" & f.ClCode & ")")))
             Next
         Next
     End Sub
