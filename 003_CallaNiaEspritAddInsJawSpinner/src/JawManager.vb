@@ -1196,7 +1196,8 @@ Partial Public Class JawManager
                     ' For example, "Chuck" on spindle 2 becomes "Chuck (Spindle2)" when "Chuck" is
                     ' already registered.
                     If chuckSimuSolids.ContainsKey(fixtureKey) Then fixtureKey &= " (Spindle" & CStr(spindleId) & ")"
-                    chuckSimuSolids.Add(fixtureKey, fixture)
+                    ' A rebuild registers the same solid again, so the entry is replaced, not added.
+                    chuckSimuSolids(fixtureKey) = fixture
                     If chuckAssembly(spindleId) Is Nothing Then
 
                         Dim chuckAssembly0 As ISimuAssembly = Nothing
@@ -1320,8 +1321,8 @@ Partial Public Class JawManager
 
         Dim spindleID As Integer
 
-        ' Any True makes every spindle spin. Only when every element of shouldBeSpinning, element
-        ' 0 included, is False do all spindles stop. Otherwise nothing changes.
+        ' Any True makes every spindle spin. Only when every spindle's state (elements 1 to
+        ' spindleCount) is False do all spindles stop. Otherwise nothing changes.
         If shouldBeSpinning.Any(Function(item As Boolean?) _
                                     item.Equals(True)) Then
 
@@ -1329,8 +1330,8 @@ Partial Public Class JawManager
                 SpinJaws1(spindleID)
             Next
 
-        ElseIf shouldBeSpinning.All(Function(item As Boolean?) _
-                                        item.Equals(False)) Then
+        ElseIf shouldBeSpinning.Skip(1).All(Function(item As Boolean?) _
+                                                item.Equals(False)) Then
 
 
             For spindleId = 1 To spindleCount

@@ -94,6 +94,42 @@ Namespace EspritConstants
         espCAxis = 2
     End Enum
 
+    Public Enum espBarfeedType
+        espBarfeedType_Unsynced = 0
+        espBarfeedType_Synced = 1
+    End Enum
+
+    Public Enum espToolPathItemType
+        espRapid = 0
+        espFeed = 1
+        espRapidRelative = 2
+        espFeedRelative = 3
+        espDwellMs = 4
+        espCancelItem = 5
+    End Enum
+
+    Public Enum espSpindleLocationType
+        espBase = 0
+        espStaticJaw = 1
+        espJaw1 = 2
+        espJaw2 = 3
+        espJaw3 = 4
+        espJaw4 = 5
+        espJaw5 = 6
+        espJaw6 = 7
+        espJaw7 = 8
+        espJaw8 = 9
+        espJaw9 = 10
+    End Enum
+
+    Public Enum espToolType
+        espTurningTool = 0
+        espGroovingTool = 1
+        espThreadingTool = 2
+        espMillingTool = 3
+        espDrillingTool = 4
+    End Enum
+
     Public Enum espMenuItemType
         espMenuCommand = 0
         espMenuSeparator = 1

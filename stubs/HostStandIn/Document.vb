@@ -44,6 +44,9 @@ Namespace Esprit
         <XmlArray("Operations"), XmlArrayItem("Operation")> Public Property OperationItems As New List(Of Operation)
         <XmlArray("SelectionSets"), XmlArrayItem("SelectionSet")> Public Property SelectionSetItems As New List(Of SelectionSet)
         <XmlArray("Simulation"), XmlArrayItem("Solid")> Public Property SolidItems As New List(Of SimulationSolid)
+        <XmlArray("Tools"), XmlArrayItem("Tool")> Public Property ToolItems As New List(Of EspritTechnology.Tool)
+        ''' <summary>The machine as the simulation shows it: its assemblies, axes, clamps and fixtures.</summary>
+        Public Property Machine As New EspritSimulation.FullSimu()
         Public Property LatheMachineSetup As New LatheMachineSetup()
         Public Property MillMachineSetup As New MillMachineSetup()
         <XmlAttribute> Public Property MachiningType As EspritConstants.espMachiningType
@@ -87,6 +90,8 @@ Namespace Esprit
 
         <XmlIgnore> Public ReadOnly Property Group As New Group()
 
+        <XmlIgnore> Public ReadOnly Property Tools As New Tools(Me)
+
         ''' <summary>What the host does when the user switches the machining mode.</summary>
         Public Sub ChangeMachineMode(ByVal mode As EspritConstants.espMachiningMode)
             MachiningMode = mode
@@ -113,7 +118,7 @@ Namespace Esprit
         ''' <summary>The document's one simulation, which raises the simulation's events.</summary>
         <XmlIgnore> Public ReadOnly Property Simulation As Simulation
             Get
-                If _simulation Is Nothing Then _simulation = New Simulation(Me, SolidItems)
+                If _simulation Is Nothing Then _simulation = New Simulation(Me, SolidItems) With {.FullSimu = Machine}
                 Return _simulation
             End Get
         End Property

@@ -150,6 +150,14 @@ Namespace Esprit
 
     Public Class CustomSpindle
         Inherits MachineAxesOwner
+        <XmlArray("Solids"), XmlArrayItem("Solid")> Public Property CustomMachineSolids As New List(Of CustomMachineSolid)
+    End Class
+
+    ''' <summary>A solid of the spindle's chuck: its base or one of its jaws.</summary>
+    Public Class CustomMachineSolid
+        <XmlAttribute> Public Property Name As String
+        <XmlAttribute> Public Property Suppress As Boolean
+        <XmlAttribute> Public Property SpindleLocation As EspritConstants.espSpindleLocationType
     End Class
 
     Public Class Tailstock

@@ -21,10 +21,14 @@ Namespace Esprit
     Public Class Operation
         Inherits GraphicObject
         Implements IOperation
-        <XmlElement("Technology", GetType(EspritTechnology.Technology)), XmlElement("DrillTechnology", GetType(EspritTechnology.ITechDrill))>
+        <XmlElement("Technology", GetType(EspritTechnology.Technology)), XmlElement("DrillTechnology", GetType(EspritTechnology.ITechDrill)),
+         XmlElement("BarFeedTechnology", GetType(EspritTechnology.TechLatheBarfeed))>
         Public Property OperationTechnology As EspritTechnology.Technology
         ''' <summary>The operations this one is made of.</summary>
         <XmlElement("Operation")> Public Property Children As New List(Of Operation)
+        ''' <summary>The tool that the operation cuts with.</summary>
+        <XmlAttribute> Public Property Tool As String
+        Public Property ToolPath As New ToolPath()
         ''' <summary>Labels of the machine's rotary axes that the operation moves.</summary>
         <XmlAttribute> Public Property RotaryAxes As String = ""
         <XmlAttribute> Public Property WorkCoordinateKey As String
@@ -78,6 +82,33 @@ Namespace Esprit
         End Sub
     End Class
 
+    Public Class ToolPath
+        <XmlElement("Item")> Public Property Items As New List(Of ToolPathItem)
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Items.Count
+            End Get
+        End Property
+
+        ''' <summary>A copy of Count items from the 1-based Start.</summary>
+        Public Function ItemCopyArray(ByVal Start As Integer, ByVal Count As Integer) As Object
+            Return Items.Skip(Start - 1).Take(Count).ToArray()
+        End Function
+
+        Public Sub Close()
+        End Sub
+    End Class
+
+    Public Class ToolPathItem
+        <XmlAttribute> Public Property Type As EspritConstants.espToolPathItemType
+        ''' <summary>
+        ''' Input for the stand-in, which cannot compute collisions: the keys of two solids that
+        ''' collide when the tool reaches this item, as "key1|key2".
+        ''' </summary>
+        <XmlAttribute> Public Property Collision As String
+    End Class
+
     ''' <summary>The operations of a document, which the host posts to a CL file.</summary>
     Public Class Operations
         Inherits HostCollection(Of Operation)
@@ -100,6 +131,21 @@ Namespace Esprit
                 RaiseEvent AfterClfileOutput(operation)
             Next
             Return clfile.ToString()
+        End Function
+    End Class
+
+    Public Class Tools
+        Private ReadOnly owner As IDualDocument
+
+        Friend Sub New(ByVal owner As IDualDocument)
+            Me.owner = owner
+        End Sub
+
+        ''' <summary>The tool with the ID; a missing ID throws.</summary>
+        Public Function Item(ByVal ToolID As String) As EspritTechnology.Tool
+            Dim found As EspritTechnology.Tool = owner.ToolItems.Find(Function(t) t.ToolID = ToolID)
+            If found Is Nothing Then Throw New ArgumentException("No tool " & ToolID)
+            Return found
         End Function
     End Class
 
@@ -180,15 +226,76 @@ Namespace Esprit
         Inherits HostCollection(Of SimulationSolid)
         Public Event OnSimulationStart()
         Public Event OnSimulationEnd()
+        Public Event OnSimulateOperation(ByVal Operation As Object)
+        Public Event OnSimulateTool(ByVal Tool As Object)
+        Public Event OnOperationStart(ByVal Operation As Object)
+        Public Event OnSimulateToolPathItem(ByVal Operation As Object, ByVal ItemIndex As Integer)
+        Public Event OnOperationEnd(ByVal Operation As Object)
+        Public Event OnToolCancel(ByVal Tool As Object)
+
+        Public Property FullSimu As EspritSimulation.FullSimu
+        ''' <summary>Whether OnSimulateToolPathItem is raised for each tool path item.</summary>
+        Public Property FireOnSimulateToolPathItem As Boolean
+        Public Property CutUpdateFrequencyBlocks As Integer = 10
+        ''' <summary>What the simulation does: playing, paused, or stepping.</summary>
+        Public Property State As String = "Stopped"
+        ''' <summary>What the simulation showed: the machine's solids at each operation, and the collisions.</summary>
+        Public ReadOnly Property Log As New List(Of String)
 
         Friend Sub New(ByVal owner As IDualDocument, ByVal items As List(Of SimulationSolid))
             MyBase.New(owner, items)
         End Sub
 
-        ''' <summary>What the host does when the user runs the simulation: start, then end.</summary>
+        Public Sub Play()
+            State = "Playing"
+        End Sub
+
+        Public Sub Pause()
+            State = "Paused"
+        End Sub
+
+        Public Sub [Step](ByVal Blocks As Integer)
+            State = "Stepping " & Blocks
+        End Sub
+
+        Public Sub StepBack(ByVal Blocks As Integer)
+            State = "Stepping back " & Blocks
+        End Sub
+
+        ''' <summary>
+        ''' What the host does when the user runs the simulation: each operation is announced, its
+        ''' tool loaded, started, its tool path items run (with the collisions they name), ended, and
+        ''' its tool put away.
+        ''' </summary>
         Public Sub Run()
+            Log.Clear()
             RaiseEvent OnSimulationStart()
+            For Each operation As Operation In Owner.OperationItems
+                RaiseEvent OnSimulateOperation(operation)
+                Dim tool As EspritTechnology.Tool = Owner.ToolItems.Find(Function(t) t.ToolID = operation.Tool)
+                If tool IsNot Nothing Then RaiseEvent OnSimulateTool(tool)
+                RaiseEvent OnOperationStart(operation)
+                Record(operation.Name & " started")
+                For index As Integer = 0 To operation.ToolPath.Count - 1
+                    If FireOnSimulateToolPathItem Then RaiseEvent OnSimulateToolPathItem(operation, index)
+                    Dim collision As String = operation.ToolPath.Items(index).Collision
+                    If Not String.IsNullOrEmpty(collision) Then
+                        Dim keys() As String = collision.Split("|"c)
+                        Log.Add(FullSimu.Collide(keys(0), keys(1)))
+                    End If
+                Next
+                RaiseEvent OnOperationEnd(operation)
+                Record(operation.Name & " ended")
+                If tool IsNot Nothing Then RaiseEvent OnToolCancel(tool)
+            Next
             RaiseEvent OnSimulationEnd()
+            State = "Stopped"
+            Record("simulation ended")
+        End Sub
+
+        Private Sub Record(ByVal moment As String)
+            Dim solids As IEnumerable(Of EspritSimulation.ISimuSolid) = FullSimu.AllClamps().Cast(Of EspritSimulation.ISimuSolid)().Concat(FullSimu.Fixtures)
+            Log.Add(moment & ": " & String.Join(", ", solids.Select(Function(s) s.Key & If(s.Enabled, "", " (off)"))))
         End Sub
 
         ''' <summary>Adds a copy of a solid standing on the given plane.</summary>

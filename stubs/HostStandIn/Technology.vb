@@ -8,12 +8,15 @@ Namespace EspritTechnology
         espTechLatheContour = 0
         espTechLatheDrill = 1
         espTechLathePark = 2
-        espTechLatheBarFeed = 3
-        espTechLatheRelativeManipulation = 4
-        espTechLatheFeedCycle = 5
-        espTechLatheProbeControl = 6
+        espLatheBarFeed = 3
+        espLatheRelativeManipulation = 4
+        espLatheFeedCycle = 5
+        espLatheProbeControl = 6
         espTechLatheCustomCycle = 7
         espTechLatheTurningTransition = 8
+        espLathePunching = 9
+        espLatheOutputProgram = 10
+        espLatheGarrot = 11
         espTechMillContour = 20
         espTechMillDrill = 21
         espTechMillWrap = 22
@@ -52,7 +55,6 @@ Namespace EspritTechnology
         End Property
     End Class
 
-    <XmlInclude(GetType(ITechDrill))>
     Public Class Technology
         Implements ITechnology
         <XmlAttribute> Public Property TechnologyType As espTechnologyType Implements ITechnology.TechnologyType
@@ -74,6 +76,10 @@ Namespace EspritTechnology
             Parameters.Remove(Item(CStr(ClCode)))
         End Sub
 
+        Public Function Parameter(ByVal ClCode As String) As Parameter
+            Return Item(ClCode)
+        End Function
+
         Public Function Item(ByVal ClCode As String) As Parameter Implements ITechnology.Item
             Dim found As Parameter = Parameters.Find(Function(p) CStr(p.ClCode) = ClCode)
             If found Is Nothing Then Throw New ArgumentException("No CL code " & ClCode)
@@ -88,6 +94,17 @@ Namespace EspritTechnology
     ''' <summary>A drilling technology; the host's drilling technologies are of their own type.</summary>
     Public Class ITechDrill
         Inherits Technology
+    End Class
+
+    ''' <summary>A bar feed, which moves the bar with the spindles synchronized or not.</summary>
+    Public Class TechLatheBarfeed
+        Inherits Technology
+        <XmlAttribute> Public Property BarFeedType As EspritConstants.espBarfeedType
+    End Class
+
+    Public Class Tool
+        <XmlAttribute> Public Property ToolID As String
+        <XmlAttribute> Public Property ToolType As EspritConstants.espToolType
     End Class
 
     ''' <summary>The technology page: it tells the add-ins which technology is edited, and lets them add to its page.</summary>

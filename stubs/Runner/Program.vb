@@ -8,7 +8,8 @@ Public Module Program
     Private Const Usage As String =
         "Runner <ProgId> [data=<host data folder>] [step ...]" & vbLf &
         "steps: open=<document.xml>  ui  command=<name>  save=<document.xml>  close" & vbLf &
-        "       mode=<espMachiningMode>  modify=lathe|mill  output (CL file)  edit=<operation> (technology page)"
+        "       mode=<espMachiningMode>  modify=lathe|mill  output (CL file)  edit=<operation> (technology page)" & vbLf &
+        "       simulate (prints what the simulation showed)"
 
     Public Function Main(ByVal args() As String) As Integer
         If args.Length < 1 Then
@@ -35,6 +36,9 @@ Public Module Program
                 Case "mode" : app.Document.ChangeMachineMode(CType([Enum].Parse(GetType(EspritConstants.espMachiningMode), value), EspritConstants.espMachiningMode))
                 Case "modify" : If value = "mill" Then app.Document.MillMachineSetup.Modify() Else app.Document.LatheMachineSetup.Modify()
                 Case "output" : Console.Write(app.Document.Operations.OutputClfile())
+                Case "simulate"
+                    app.Document.Simulation.Run()
+                    app.Document.Simulation.Log.ForEach(Sub(line) Console.WriteLine("  " & line))
                 Case "edit" : PrintPage(app, app.Document.Operations(value))
                 Case "command"
                     Dim command As EspritCommands.Command = app.AddIn.Commands.Find(Function(c) c.Name = value)

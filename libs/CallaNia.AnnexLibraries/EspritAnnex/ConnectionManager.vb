@@ -17,6 +17,7 @@ Namespace EspritAnnex
 
         Public Sub Connect(ByVal application As Esprit.Application) Implements IConnectionManager.Connect
             espritApplication = application
+            OutputWindowUtilitiesActive.ActiveApplication = application
             RaiseEvent AddInConnect(application)
             If application.Document IsNot Nothing Then
                 RaiseEvent DocumentInitialize(application.Document, application.Document.FileName)
