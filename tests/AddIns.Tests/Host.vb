@@ -43,6 +43,7 @@ Friend Class Host
     Public Sub Dispose() Implements IDisposable.Dispose
         App.Quit()
         AddIn.OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, Nothing)
+        If Directory.Exists(App.TempDir) Then Directory.Delete(App.TempDir, True)
     End Sub
 
 End Class
