@@ -192,7 +192,13 @@ Namespace Esprit
         Public Sub WorkCoordinate(ByVal Destination As WorkCoordinate, ByVal Copies As Integer)
             For Each member As Operation In MemberKeys.Select(Function(k) Document.FindGraphic(k)).OfType(Of Operation)().ToList()
                 For copyIndex As Integer = 1 To Copies
-                    Dim copy As Operation = CType(member.Copy(), Operation)
+                    ' A copy has its own technology, tool path and children: the operation goes
+                    ' through the document's XML form and back.
+                    Dim serializer As New XmlSerializer(GetType(Operation))
+                    Dim text As New IO.StringWriter()
+                    serializer.Serialize(text, member)
+                    Dim copy As Operation = CType(serializer.Deserialize(New IO.StringReader(text.ToString())), Operation)
+                    copy.Key = Nothing
                     copy.Layer = Document.ActiveLayerName
                     Document.Adopt(copy)
                     copy.WorkCoordinate = Destination
