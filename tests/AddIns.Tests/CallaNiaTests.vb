@@ -54,13 +54,15 @@ End Class
 Public Class AutoParkTests
 
     <Fact>
-    Public Sub ReportsTheDataFolder_AndFindsTheModelDataOfTheLatheSetupsPartNumberOnly()
+    Public Sub ReportsTheDataFolder_AndFindsTheModelAndParkPositionsOfTheLatheSetupsPartNumberOnly()
         Esprit.Application.DataFolder = Host.Data("HostData")
         Dim connected As New Host("BraveFen.Connect", "lathe.xml")
         connected.App.OpenDocument(Host.Data("lathe-unknown.xml"))
         Dim lines As List(Of String) = connected.App.OutputWindow.Lines
         Assert.Equal({"Info: Data folder = " & Path.Combine(Host.Data("HostData"), "Technology", "Auto Park"),
                       "Info: Machine tool model data of part number 123456: series NT, model 1000, bed length 1500 mm, options W (123456.xml)",
+                      "Info: Spindle 1 park position: axis Z, 500 mm, 19.685 in, CL file value 4008, code G28",
+                      "Info: Spindle 2 park position: axis B, 38 mm, 1.5 in, CL file value 4008, code G53",
                       "Warning: No valid data items" & vbLf & "could be found in the Data folder." & vbLf},
                      lines)
         connected.Dispose()

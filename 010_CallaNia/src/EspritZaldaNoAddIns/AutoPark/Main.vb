@@ -16,27 +16,35 @@ Friend Module Main
   Friend graphicsCollection As Object
 
   ''' <summary>
-  ''' Reads the data files (each the serialized MachineToolModelData of one model) and reports the
-  ''' one whose part number is the lathe setup's. Without a part number, or when no file holds
-  ''' that model, reports that no valid data was found.
+  ''' Reads the data files (each the serialized AutoParkData of one model) and reports the model
+  ''' whose part number is the lathe setup's and its spindle park positions. Without a part
+  ''' number, or when no file holds that model, reports that no valid data was found.
   ''' </summary>
   Friend Function TryGetMachineToolParkPositions() As Boolean
     Dim espritApplication As Esprit.Application = activeDocument.Application
     Dim partNumber As String = Nothing
     If ZaldaNoProperties.TryGetZaldaNoProperties(latheMachineSetup.CustomProperties, partNumber) AndAlso Directory.Exists(dataFolder) Then
-      Dim serializer As New DataContractSerializer(GetType(MachineToolModelData))
+      Dim serializer As New DataContractSerializer(GetType(AutoParkData))
       For Each dataFile As String In Directory.GetFiles(dataFolder, "*.xml")
-        Dim model As MachineToolModelData = Nothing
+        Dim data As AutoParkData = Nothing
         Try
           Using stream As FileStream = File.OpenRead(dataFile)
-            model = CType(serializer.ReadObject(stream), MachineToolModelData)
+            data = CType(serializer.ReadObject(stream), AutoParkData)
           End Using
         Catch ex As SerializationException
         End Try
-        If model IsNot Nothing AndAlso model.PartNumber = partNumber Then
+        If data IsNot Nothing AndAlso data.MachineToolModelData IsNot Nothing AndAlso data.MachineToolModelData.PartNumber = partNumber Then
+          Dim model As MachineToolModelData = data.MachineToolModelData
           EspritAnnex.OutputWindowUtilities.WriteTrace(espritApplication, TraceLevel.Info,
             StringUtilities.SafeFormat(Nothing, "Machine tool model data of part number {0}: series {1}, model {2}, bed length {3} mm, options {4} ({5})",
                                        model.PartNumber, model.SeriesName, model.ModelNumber, model.BedLengthMetric, model.Options, Path.GetFileName(dataFile)))
+          For Each position As SpindleParkPositionData In If(data.SpindleParkPositions, New List(Of SpindleParkPositionData))
+            ' The converting getters read the model's decimal places.
+            position.MachineToolModelData = model
+            EspritAnnex.OutputWindowUtilities.WriteTrace(espritApplication, TraceLevel.Info,
+              StringUtilities.SafeFormat(Nothing, "Spindle {0} park position: axis {1}, {2} mm, {3} in, CL file value {4}, code {5}",
+                                         position.SpindleId, position.AxisLabel, position.ParkPositionMetric, position.ParkPositionInch, position.CLFileValue, position.Code))
+          Next
           Return True
         End If
       Next
