@@ -3,7 +3,8 @@ Imports CallaNia.AnnexLibraries
 
 ''' <summary>
 ''' The add-in's start: one command that, with a lathe document open, opens the turning work
-''' coordinates of that document.
+''' coordinates of that document; and the dialog's Autorun choice, which creates them before the
+''' document's CL file output and/or simulation.
 ''' </summary>
 <ProgId("TurningWorkCoordinatesZaldaNo.Connect"), ComVisible(True), ClassInterface(ClassInterfaceType.None), Guid("5E0C8A3D-2B7F-4C1E-9A66-3F0D2C8B7E41")>
 Public NotInheritable Class Connect
@@ -16,6 +17,8 @@ Public NotInheritable Class Connect
 
     Private WithEvents _ConnectionManager As IConnectionManager
     Private WithEvents hostAddIn As EspritCommands.AddIn
+    Private WithEvents operations As Esprit.Operations
+    Private WithEvents simulation As Esprit.Simulation
     Private espritApplication As Esprit.Application
     Private addInCookie As Integer
     Private commandId As Integer
@@ -88,6 +91,8 @@ Public NotInheritable Class Connect
     Private Sub _ConnectionManager_AddInDisconnect() Handles _ConnectionManager.AddInDisconnect
         hostAddIn.DeleteCommand(commandId)
         hostAddIn = Nothing
+        operations = Nothing
+        simulation = Nothing
         espritApplication = Nothing
     End Sub
 
@@ -104,6 +109,38 @@ Public NotInheritable Class Connect
         Using form As New TurningWC_form(New TurningWorkCoordinates(espritApplication.Document))
             form.ShowDialog(ApplicationWindow)
         End Using
+    End Sub
+
+    Private Sub _ConnectionManager_DocumentInitialize(ByVal document As Esprit.Document, ByVal fileName As String) Handles _ConnectionManager.DocumentInitialize
+        operations = document.Operations
+        simulation = document.Simulation
+    End Sub
+
+    Private Sub _ConnectionManager_DocumentClosed(ByVal espritIsShuttingDown As Boolean) Handles _ConnectionManager.DocumentClosed
+        operations = Nothing
+        simulation = Nothing
+    End Sub
+
+    ''' <summary>The CL file output begins with its first operation.</summary>
+    Private Sub operations_BeforeClfileOutput(ByVal Operation As Object) Handles operations.BeforeClfileOutput
+        If Operation Is operations(1) Then
+            Autorun(1)
+        End If
+    End Sub
+
+    Private Sub simulation_OnSimulationStart() Handles simulation.OnSimulationStart
+        Autorun(2)
+    End Sub
+
+    ''' <summary>
+    ''' Creates the work coordinates from the kept choices, as Apply does, when the Autorun choice
+    ''' (0 none, 1 before post, 2 before simulation, 3 both) holds this moment's bit.
+    ''' </summary>
+    Private Sub Autorun(ByVal moment As Integer)
+        If (My.Settings.AuRun And moment) <> 0 AndAlso IsLatheDocumentOpen() Then
+            Dim workCoordinates As New TurningWorkCoordinates(espritApplication.Document)
+            workCoordinates.CreateTurningWorkCoordinates()
+        End If
     End Sub
 
     Private Function IsLatheDocumentOpen() As Boolean

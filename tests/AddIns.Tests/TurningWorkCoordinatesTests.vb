@@ -71,6 +71,32 @@ Public Class TurningWorkCoordinatesTests
         reopened.Dispose()
     End Sub
 
+    ''' <summary>Chooses the dialog's Autorun entry and closes the dialog, which keeps the choice.</summary>
+    Private Shared Sub ChooseAutorun(ByVal connected As Host, ByVal index As Integer)
+        Using New DialogUser(
+            Sub(dialog)
+                CType(DialogUser.Field(dialog, "Autorun"), ComboBox).SelectedIndex = index
+                CType(DialogUser.Field(dialog, "btnClose"), Button).PerformClick()
+            End Sub)
+            connected.App.AddIn.Click(connected.Command("Turning Work Coordinate"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AutorunBeforePostCreatesTheWorkCoordinatesAtTheCLFileOutput_AndNotAtTheSimulation()
+        Dim connected As Host = Open()
+        Try
+            ChooseAutorun(connected, 1)
+            connected.App.Document.Simulation.Run()
+            Assert.Empty(connected.App.Document.WorkCoordinateItems)
+            connected.App.Document.Operations.OutputClfile()
+            Assert.Equal({"Main spindle", "Sub spindle"}, connected.App.Document.WorkCoordinateItems.Select(Function(w) w.Name))
+        Finally
+            ChooseAutorun(connected, 0)
+            connected.Dispose()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ANonNumericZOffsetIsRefused()
         Dim connected As Host = Open()
