@@ -7,7 +7,7 @@ Public Module Program
 
     Private Const Usage As String =
         "Runner <ProgId> [data=<host data folder>] [step ...]" & vbLf &
-        "steps: open=<document.xml>  ui  command=<name>  save=<document.xml>  close" & vbLf &
+        "steps: open=<document.xml>  ui  command=<name>  click=<name> (its dialogs wait for you)  save=<document.xml>  close" & vbLf &
         "       mode=<espMachiningMode>  modify=lathe|mill  output (CL file)  edit=<operation> (technology page)" & vbLf &
         "       simulate (prints what the simulation showed)"
 
@@ -45,6 +45,7 @@ Public Module Program
                     Using New DialogWatcher(AddressOf Console.WriteLine)
                         app.AddIn.Click(command)
                     End Using
+                Case "click" : app.AddIn.Click(app.AddIn.Commands.Find(Function(c) c.Name = value))
                 Case Else
                     Console.Error.WriteLine(Usage)
                     Return 2
