@@ -5,13 +5,16 @@ Imports Xunit
 Public Class TombstoneManagerTests
 
     <Fact>
-    Public Sub ConnectAddsCommandsAndButtons_EnabledWithADocument_RefusedWithoutLicence_RemovedOnDisconnect()
+    Public Sub ConnectAddsCommandsAndButtons_RestoredAfterAToolbarReset_EnabledWithADocument_RefusedWithoutLicence_RemovedOnDisconnect()
         Dim host As New Host("TombstoneManagerPRIRODEX.Connect")
         Assert.Equal({"Tombstone Manager", "Undo Tombstone"}, host.App.AddIn.Commands.Select(Function(c) c.Name))
         Dim buttons As List(Of Esprit.ToolBarControl) = host.App.ToolBars.Item(23).Controls
         Assert.Equal(host.App.AddIn.Commands.Select(Function(c) c.Id), buttons.Select(Function(b) b.Command))
         Assert.All(buttons, Sub(b) Assert.True(File.Exists(b.SmallBitmap)))
         Assert.False(host.Enabled("Tombstone Manager"))
+        ' A toolbar reset empties the toolbar; the add-in puts its buttons back.
+        host.App.ResetToolBar(host.App.ToolBars.Item(23))
+        Assert.Equal(host.App.AddIn.Commands.Select(Function(c) c.Id), host.App.ToolBars.Item(23).Controls.Select(Function(b) b.Command))
 
         host.App.OpenDocument(Host.Data("tombstone.xml"))
         Assert.True(host.Enabled("Tombstone Manager"))
