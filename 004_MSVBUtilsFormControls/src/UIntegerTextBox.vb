@@ -10,9 +10,11 @@ Public Class UIntegerTextBox
 
     Public Overridable Property Value() As Integer
         Get
-            ' Empty text or a number beyond the Integer range makes Parse throw; invariant
-            ' culture reads the digits the same everywhere.
-            Return Integer.Parse(MyBase.Text, CultureInfo.InvariantCulture)
+            ' Empty text, or a number beyond the Integer range, reads 0; invariant culture reads
+            ' the digits the same everywhere.
+            Dim number As Integer
+            Integer.TryParse(MyBase.Text, NumberStyles.Integer, CultureInfo.InvariantCulture, number)
+            Return number
         End Get
         Set(ByVal value As Integer)
             Try

@@ -122,6 +122,9 @@ Partial Public Class UserParameterManager
             End If
 
             supportCAxisOnly = Not supportAllRotaryAxes.Contains(activeModelName)
+            ' Set before the rotary axes are compared, since a change of labels rewrites the
+            ' operations with this flag.
+            isNTModel = (activeModelName = "NT" OrElse activeModelName = "NTX")
 
             UpdateallAvailableRotaryAxesLathe()
 
@@ -132,8 +135,6 @@ Partial Public Class UserParameterManager
             If Not OnEditHandlerAdded Then
                 TryAddOnEditHandler()
             End If
-
-            isNTModel = (activeModelName = "NT" OrElse activeModelName = "NTX")
         Else
             If ClfileOutputHandlersAdded Then
                 TryRemoveClfileOutputHandlers()

@@ -84,7 +84,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + xPath + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to get " + xPath + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -103,15 +103,14 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + xPath + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to get " + xPath + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
 
         /// <summary>
         /// A missing attribute makes GetNamedItem return null, and reading Value then throws; that
-        /// is the not-found path. A null xmlNode or a node without attributes also fails, and the
-        /// message built in the handler then throws NullReferenceException itself.
+        /// is the not-found path. A null xmlNode or a node without attributes also fails there.
         /// </summary>
         public static void GetAttribute(ref XmlNode xmlNode, ref string Name, ref string Value, [Optional, DefaultParameterValue(false)] bool DisableError)
         {
@@ -125,7 +124,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + Name + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to get " + Name + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -147,7 +146,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + Name + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to get " + Name + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -168,7 +167,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + Name + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to get " + Name + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -189,7 +188,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + Name + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to get " + Name + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -220,10 +219,6 @@ namespace MS.VB.Utils.XMLUtilities
             }
         }
 
-        /// <summary>
-        /// A null xmlNode reaches the handler, where building the message from xmlNode.OuterXml
-        /// throws NullReferenceException unless DisableError is true.
-        /// </summary>
         public static void GetInnerText(ref XmlNode xmlNode, ref string Value, [Optional, DefaultParameterValue(false)] bool DisableError)
         {
             Value = null;
@@ -238,7 +233,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get value in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to get value in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -281,7 +276,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get value in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to get value in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -322,7 +317,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get value in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to get value in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }

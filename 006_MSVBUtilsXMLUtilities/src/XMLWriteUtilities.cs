@@ -31,7 +31,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to set " + Name + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to set " + Name + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -49,7 +49,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to set " + Name + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to set " + Name + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -69,7 +69,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to set " + Name + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to set " + Name + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -88,7 +88,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to set " + Name + " in " + xmlNode.OuterXml.ToString());
+                    throw new Exception("Failed to set " + Name + " in " + xmlNode?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -108,7 +108,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to set value in " + xmlElement.OuterXml.ToString());
+                    throw new Exception("Failed to set value in " + xmlElement?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -128,7 +128,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to set value in " + xmlElement.OuterXml.ToString());
+                    throw new Exception("Failed to set value in " + xmlElement?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -146,7 +146,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to set value in " + xmlElement.OuterXml.ToString());
+                    throw new Exception("Failed to set value in " + xmlElement?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -164,7 +164,7 @@ namespace MS.VB.Utils.XMLUtilities
                 ProjectData.SetProjectError(ex);
                 Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to set value in " + xmlElement.OuterXml.ToString());
+                    throw new Exception("Failed to set value in " + xmlElement?.OuterXml);
                 ProjectData.ClearProjectError();
             }
         }
@@ -179,10 +179,9 @@ namespace MS.VB.Utils.XMLUtilities
             try
             {
                 XMLReadUtilities.GetSingleNode(ref xmlDocument, ref xPath, ref Node, true);
-                // RemoveAll clears the node's attributes and children but leaves the empty element
-                // in its parent, so the path still matches afterwards.
+                // The node leaves its parent, so the path no longer matches afterwards.
                 if (Node != null)
-                    Node.RemoveAll();
+                    Node.ParentNode.RemoveChild(Node);
             }
             catch (Exception ex)
             {

@@ -15,15 +15,24 @@ Partial Public Class OptionsDialog
     End Sub
 
     Private Sub UpdateDefinition_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpdateDefinition.Click
-        NumSides = CInt(Numberofsides.Text)
-        ' Preserve keeps the grids already made. Zero sides gives an empty array, and non-numeric
-        ' text makes CInt throw.
+        ' Empty or non-numeric text leaves the definition as it is.
+        If Not Integer.TryParse(Numberofsides.Text, NumSides) Then
+            Return
+        End If
+        ' A later click makes the grids anew for the count entered.
+        If Not FirstClick Then
+            For Each grid As PropertyGrid In TSSides
+                If grid IsNot Nothing Then grid.Dispose()
+            Next
+            FirstClick = True
+        End If
+        ' Zero sides gives an empty array.
         ReDim Preserve TSSides(NumSides - 1)
-        ' The height grows 500 per side; for example, 3 sides gives 148 + 1500 = 1648.
-        ClientSize = New System.Drawing.Size(682, 148 + NumSides * 500)
+        ' The grids stand side by side, 350 apart, so the width grows 350 per side; for example,
+        ' 3 sides gives 1050.
+        ClientSize = New System.Drawing.Size(Math.Max(682, 350 * NumSides), 448)
         Dim cnt As Integer
-        ' Grids are added only on the first click, so later clicks resize the form but add no
-        ' grids.
+        ' A grid for each side.
         If FirstClick Then
             For cnt = 1 To NumSides
                 TSSides(cnt - 1) = New PropertyGrid

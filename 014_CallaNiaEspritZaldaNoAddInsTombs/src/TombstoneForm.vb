@@ -254,13 +254,14 @@ Public Class TombstoneForm
     End Sub
 
     ''' <summary>
-    ''' Processing is always cleared in Finally, and exceptions from creation are swallowed.
+    ''' Processing is always cleared in Finally, and an error that stops creation is shown.
     ''' </summary>
     Private Sub CreateParts_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CreateParts.Click
         Try
             CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Processing = True
             CreateTombstoneParts()
         Catch ex As System.Exception
+            MessageBox.Show(Me, ex.Message)
         Finally
             CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Processing = False
         End Try
@@ -319,6 +320,7 @@ Public Class TombstoneForm
 
         Dim WorkCoords As Esprit.WorkCoordinates = CType(CurrentDoc, Esprit.IDualDocument).WorkCoordinates
         If WorkCoords.Count = 0 Then
+            CType(CurrentDoc, Esprit.IDualDocument).ActiveLayer = CurrentLayer
             Return
         End If
 
@@ -334,7 +336,7 @@ Public Class TombstoneForm
                 For iPart = 0 To CurrentSideNode.Nodes.Count - 1
                     Dim CurrentPartNode As TreeNode = TombstoneTreeView.Nodes(iSide).Nodes(iPart)
                     ' A blank or non-numeric value node makes this conversion throw.
-                    ' CreateParts_Click swallows the exception.
+                    ' CreateParts_Click shows the error.
                     StandardWCValueFromDialogBox = CType(CurrentPartNode.Nodes(3).Text, Integer) 'standardWC
                     AdditionalWCValueFromDialogBox = CType(CurrentPartNode.Nodes(4).Text, Integer) 'additionalWC
 
@@ -428,14 +430,16 @@ Public Class TombstoneForm
                         Dim NewWorkCoordinate As Esprit.WorkCoordinate
                         NewWorkCoordinate = Nothing
 
-                        ' When this test fails, NewWorkCoordinate stays Nothing and is still
-                        ' passed on below.
+                        ' When this test fails, creation stops and the original layer is active
+                        ' again.
                         If AllTrueWC Or AllFalseWC Then
                             NewWorkCoordinate = CreateWorkCoordinate(PrevWCNumber, CurrentNumberOfParts, CurrentWorkPlane, CurrentWorkCoordinate, WCIndex, iSide, iPart, CumulativeAngle, xt, yt, zt, SideIndex, StandardWCValueFromDialogBox, AdditionalWCValueFromDialogBox)
                         Else
                             MessageBox.Show(Me, "ERROR : WORK COORDINATES NOT SET CORRECTLY!!! PLEASE FOLLOW THE HELP.")
                             ResetSettings()
                             Close()
+                            CType(CurrentDoc, Esprit.IDualDocument).ActiveLayer = CurrentLayer
+                            Return
                         End If
                         'copy operations
                         If PrevWCNumber = 0 Then
@@ -559,9 +563,9 @@ Public Class TombstoneForm
         Dim CurrentDoc As Esprit.Document = CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document
         Dim Planename As String = String.Empty
         Planename = My.Resources.PlaneName
-        ' WCIndex is already 1-based, so the first work coordinate shows as WC#2. Side and part
+        ' WCIndex is already 1-based, so the first work coordinate shows as WC#1. Side and part
         ' are 0-based and show from 1.
-        Planename = SafeFormat(Planename, "WC#{0}; copied Side#{1}; part#{2}", WCIndex + 1, SideIndex + 1, PartIndex + 1)
+        Planename = SafeFormat(Planename, "WC#{0}; copied Side#{1}; part#{2}", WCIndex, SideIndex + 1, PartIndex + 1)
         Dim CurrentAngleCos As Double
         Dim CurrentAngleSin As Double
         Dim NewPlane As Esprit.Plane
@@ -638,7 +642,7 @@ Public Class TombstoneForm
         Dim NewWCName As String = String.Empty
 
         NewWCName = My.Resources.PlaneName
-        NewWCName = SafeFormat(NewWCName, "WC#{0}; copied Side#{1}; part#{2}", WCIndex + 1, SideIndex + 1, PartIndex + 1)
+        NewWCName = SafeFormat(NewWCName, "WC#{0}; copied Side#{1}; part#{2}", WCIndex, SideIndex + 1, PartIndex + 1)
 
         Dim NewWorkCoordinate As Esprit.WorkCoordinate
         NewWorkCoordinate = CType(doc, Esprit.IDualDocument).WorkCoordinates.Add(NewWCName)
@@ -852,7 +856,8 @@ Public Class TombstoneForm
 
 
     ''' <summary>
-    ''' Only checks that both fields are present and numeric. Decimals and negative values pass.
+    ''' Checks that both fields are present and numeric, with at least one side. Decimals and
+    ''' negative angles pass.
     ''' </summary>
     Private Function IsOptionsDataValid() As Boolean
         If String.IsNullOrWhiteSpace(Numberofsides.Text) OrElse _
@@ -861,6 +866,10 @@ Public Class TombstoneForm
         End If
         ' data must be numeric
         If Not (IsNumeric(Numberofsides.Text) AndAlso IsNumeric(anglebetweensides.Text)) Then
+            Return False
+        End If
+        ' The tree starts at the first side.
+        If CType(Numberofsides.Text, Integer) < 1 Then
             Return False
         End If
 
@@ -875,8 +884,8 @@ Public Class TombstoneForm
 
         Select Case OptionType
 
-            ' Selecting the first side raises AfterSelect, which shows the side groups. This
-            ' throws when there are no sides.
+            ' Selecting the first side raises AfterSelect, which shows the side groups. Runs only
+            ' after IsOptionsDataValid has checked that there is a side.
             Case UpdateType.All
                 ' Adds new side nodes based on the number of sides and modifies them to contain a default number of part nodes
                 AddSideNodes()
@@ -1073,6 +1082,7 @@ Public Class TombstoneForm
                 TreeViewDataAccess.SaveTreeViewData(TombstoneTreeView, .FileName)
             End If
         End With
+        SaveFileDialog1.Dispose()
     End Sub
 
     Private Sub OpenXMLButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenXMLButton.Click
@@ -1121,9 +1131,9 @@ Public Class TombstoneForm
                 Dim LocationOfDegreeNum As Integer = InStrRev(AngleBetween, "s")
                 anglebetweensides.Text = Strings.Right(AngleBetween, Len(AngleBetween) - LocationOfDegreeNum)
                 For index = 0 To TombstoneTreeView.Nodes.Count - 1
-                    ' Tags become the node count. For the first side this is one less than the
-                    ' count AddPartNodesToSideNode stored.
-                    TombstoneTreeView.Nodes(index).Tag = CType(TombstoneTreeView.Nodes(index).Nodes.Count, Integer)
+                    ' Tags become the part count AddPartNodesToSideNode stored; the first side
+                    ' holds one part node less.
+                    TombstoneTreeView.Nodes(index).Tag = CType(TombstoneTreeView.Nodes(index).Nodes.Count, Integer) + If(index = 0, 1, 0)
                 Next
             End If
             ResetTombstone.Enabled = True

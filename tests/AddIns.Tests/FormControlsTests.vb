@@ -26,8 +26,11 @@ Public Class FormControlsTests
             Assert.Equal("305", box.Text)
             box.Text = "42"
             Assert.Equal(42, box.Value)
+            ' An empty box, or more digits than an Integer holds, reads 0.
             box.Text = ""
-            Assert.Throws(Of FormatException)(Function() box.Value)
+            Assert.Equal(0, box.Value)
+            box.Text = "99999999999"
+            Assert.Equal(0, box.Value)
         End Using
     End Sub
 

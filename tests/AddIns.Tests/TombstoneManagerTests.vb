@@ -85,8 +85,8 @@ Public Class TombstoneFormTests
 
         ' Front and Top are used by operations, Spare is not; side 1 holds one part, side 2 two.
         Dim planes As List(Of Esprit.Plane) = doc.PlaneItems.Skip(1).ToList()
-        Assert.Equal({"WC#2; copied Side#1; part#1", "WC#2; copied Side#2; part#1", "WC#2; copied Side#2; part#2",
-                      "WC#3; copied Side#1; part#1", "WC#3; copied Side#2; part#1", "WC#3; copied Side#2; part#2"},
+        Assert.Equal({"WC#1; copied Side#1; part#1", "WC#1; copied Side#2; part#1", "WC#1; copied Side#2; part#2",
+                      "WC#2; copied Side#1; part#1", "WC#2; copied Side#2; part#1", "WC#2; copied Side#2; part#2"},
                      planes.Select(Function(p) p.Name))
         ' Front stands at X 10, Z 5: shifted by 100 in X, then turned 90 degrees about Y for side 2.
         Assert.Equal({110.0, 5.0}, {planes(0).X, planes(0).Z})
@@ -110,6 +110,32 @@ Public Class TombstoneFormTests
         Assert.Equal(3, doc.OperationItems.Count)
     End Sub
 
+    ''' <summary>Gives the first part of side 2 the standard number typed.</summary>
+    Private Sub SetStandardNumber(ByVal number As String)
+        Dim tree As TreeView = Find(Of TreeView)("TombstoneTreeView")
+        tree.SelectedNode = tree.Nodes(1).Nodes(0)
+        Find(Of TextBox)("StandardWC").Text = number
+        Click("UpdateAllValues")
+    End Sub
+
+    <Fact>
+    Public Sub AnErrorThatStopsCreationIsShown()
+        Define()
+        SetStandardNumber("G55")
+        Click("CreateParts")
+        Assert.Contains("""G55""", host.Dialogs.Single())
+    End Sub
+
+    <Fact>
+    Public Sub SetNumbersMixedWithAutomaticOnesStopCreation_WithTheLayerPutBack()
+        Define()
+        SetStandardNumber("55")
+        Click("CreateParts")
+        Assert.Contains("WORK COORDINATES NOT SET CORRECTLY", host.Dialogs.Single())
+        Assert.Equal(3, host.App.Document.WorkCoordinateItems.Count)
+        Assert.Equal("Default", host.App.Document.ActiveLayerName)
+    End Sub
+
     <Fact>
     Public Sub TheTreeIsKeptAndReadBackWhenTheFormOpensAgain()
         Define()
@@ -123,12 +149,15 @@ Public Class TombstoneFormTests
         Assert.Equal({"100", "0", "0", "0", "0"}, tree.Nodes(1).Nodes(1).Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
         Assert.Equal({"2", "90"}, {again.Numberofsides.Text, again.anglebetweensides.Text.Trim()})
         Assert.True(CType(again.Controls.Find("FixtureTree", True).Single(), TreeView).Nodes(0).Checked)
+        ' The first side holds one part node less than its count.
+        tree.SelectedNode = tree.Nodes(0)
+        Assert.Equal("2", again.Controls.Find("NumberOfParts", True).Single().Text)
         again.Close()
     End Sub
 
     <Fact>
     Public Sub AnEmptyOrNonNumericSideCountIsRefused()
-        For Each sides As String In {"", "four"}
+        For Each sides As String In {"", "four", "0"}
             form.Numberofsides.Text = sides
             form.anglebetweensides.Text = "90"
             Click("UpdateDefinition")
@@ -138,13 +167,18 @@ Public Class TombstoneFormTests
     End Sub
 
     <Fact>
-    Public Sub OptionsDialogShowsAGridPerSide()
+    Public Sub OptionsDialogShowsAGridPerSide_WithinTheDialog_AndRefusesAnEmptyCount()
         Using dialog As New OptionsDialog()
             dialog.Show()
+            Dim update As Button = CType(dialog.Controls.Find("UpdateDefinition", True).Single(), Button)
+            dialog.Numberofsides.Text = ""
+            update.PerformClick()
+            Assert.Empty(dialog.Controls.OfType(Of PropertyGrid)())
             dialog.Numberofsides.Text = "3"
-            CType(dialog.Controls.Find("UpdateDefinition", True).Single(), Button).PerformClick()
+            update.PerformClick()
             Dim grids As IEnumerable(Of PropertyGrid) = dialog.Controls.OfType(Of PropertyGrid)()
             Assert.Equal({1, 2, 3}, grids.Select(Function(g) CType(g.SelectedObject, SidePropertyGrid).Side))
+            Assert.All(grids, Sub(g) Assert.True(dialog.ClientRectangle.Contains(g.Bounds)))
         End Using
     End Sub
 

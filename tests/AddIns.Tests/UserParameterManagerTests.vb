@@ -54,6 +54,22 @@ Public Class UserParameterManagerTests
     End Sub
 
     <Fact>
+    Public Sub ASetupEditedToAnNTModelWithOtherAxisLabelsGetsTheNTParameters()
+        Esprit.Application.DataFolder = Host.Data("HostData")
+        Dim connected As New Host("UserParameterManager.Connect", "parameters.xml")
+        Dim setup As Esprit.LatheMachineSetup = connected.App.Document.LatheMachineSetup
+        setup.CustomSettingStr1 = "MX"
+        connected.App.Document.ChangeMachineMode(EspritConstants.espMachiningMode.espLatheMode)
+        Assert.DoesNotContain(4038, Codes(connected, "Face").Keys)
+
+        setup.CustomSettingStr1 = "NT"
+        setup.TurretItems(0).CustomTurretDefinition.CustomMachineAxes(1).Label = "A"
+        setup.Modify()
+        Assert.Contains(4038, Codes(connected, "Face").Keys)
+        connected.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub TheTechnologyPageShowsTheParametersGroup()
         Dim connected As Host = Open("parameters.xml")
         Dim drill As Esprit.Operation = connected.App.Document.Operations("Cross drill")

@@ -29,7 +29,7 @@ Public Class XMLUtilitiesTests
     End Sub
 
     <Fact>
-    Public Sub WritesAttributesAndText_AndDeleteNodeEmptiesIt()
+    Public Sub WritesAttributesAndText_AndDeleteNodeRemovesIt()
         Dim doc As XmlDocument = Load()
         Dim node As XmlNode = doc.SelectSingleNode("/Machine/Axis")
         XMLWriteUtilities.SetAttribute(doc, node, "limit", 1.23456789)
@@ -39,8 +39,8 @@ Public Class XMLUtilitiesTests
         Assert.Equal({"3", "1.234568", "Turret"}, {node.Attributes("count").Value, node.Attributes("limit").Value, node.InnerText})
 
         XMLWriteUtilities.DeleteNode(doc, "/Machine/Axis")
-        Assert.Equal({0, 0}, {node.Attributes.Count, node.ChildNodes.Count})
-        Assert.Same(node, doc.SelectSingleNode("/Machine/Axis"))
+        Assert.Null(doc.SelectSingleNode("/Machine/Axis"))
+        Assert.Null(node.ParentNode)
     End Sub
 
     <Fact>
