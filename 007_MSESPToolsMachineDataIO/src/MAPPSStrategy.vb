@@ -121,8 +121,8 @@ Public Class MAPPSStrategy
         Dim Count As Integer
         Dim SourceEl As String
         Dim SourceElements() As String
-        ' Any exception stops the remaining moves and is not passed to the caller, so
-        ' ImportMachineData still goes on to report 100.
+        ' Any exception stops the remaining moves and is passed to the caller, so
+        ' ImportMachineData does not report 100.
         Try
             SourceElements = Directory.GetDirectories(Source)
             Count = 0
@@ -154,7 +154,7 @@ Public Class MAPPSStrategy
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 

@@ -103,8 +103,7 @@ Public Class PCStrategy
         End Try
     End Sub
     ''' <summary>
-    ''' Every exception is swallowed here, so a partial move still lets the import go on to
-    ''' cleanup and report 100.
+    ''' A failed move is passed on, so the import stops before cleanup and does not report 100.
     ''' </summary>
     Protected Sub MoveESPRITDataFolder(ByVal Source As String)
         Try
@@ -161,7 +160,7 @@ Public Class PCStrategy
             Next
 
         Catch ex As Exception
-            'Catch the exception and go on.
+            Throw
         End Try
     End Sub
     ''' <summary>

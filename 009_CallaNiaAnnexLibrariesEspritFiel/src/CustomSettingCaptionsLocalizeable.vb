@@ -150,7 +150,7 @@ Public Class CustomSettingCaptionsGroupLocalizable
     End Property
 
     ' Hides custom cycles if the name is not CustomSettingCaptions
-    <DataMember()> Public Property HideCustomSettingsWithEmptyCaption As Boolean
+    <DataMember()> Public Property HideCustomSettingsWithEmptyCaption As Boolean Implements ICustomSettingCaptionsGroup.HideCustomSettingsWithEmptyCaption
 
     ''' <summary>
     ''' Working store with one captions object per language. The Captions list above is only the

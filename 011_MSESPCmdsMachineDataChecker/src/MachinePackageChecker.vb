@@ -10,7 +10,7 @@ Public NotInheritable Class MachinePackageChecker
 
     ''' <summary>
     ''' The part number and revision of the installed machine data: the Value of the machine data
-    ''' node in the host's machine data file, named after the host. Nothing when the file or the
+    ''' node in the host's machine data file, named after the host. Throws when the file or the
     ''' node is missing.
     ''' </summary>
     Public Shared Function GetPartNumber() As String
@@ -18,12 +18,9 @@ Public NotInheritable Class MachinePackageChecker
         Dim partNumber As String = Nothing
         Dim document As New XmlDocument()
         Dim node As XmlNode = Nothing
-        Try
-            document.Load(IO.Path.Combine(PathUtilities.GetDataFolder(""), host & "MachineData.xml"))
-            XMLReadUtilities.GetSingleNode(document, "/" & host & "-INFO/" & host & "MachineData", node, False)
-            XMLReadUtilities.GetAttribute(node, "Value", partNumber, False)
-        Catch ex As Exception
-        End Try
+        document.Load(IO.Path.Combine(PathUtilities.GetDataFolder(""), host & "MachineData.xml"))
+        XMLReadUtilities.GetSingleNode(document, "/" & host & "-INFO/" & host & "MachineData", node, False)
+        XMLReadUtilities.GetAttribute(node, "Value", partNumber, False)
         Return partNumber
     End Function
 

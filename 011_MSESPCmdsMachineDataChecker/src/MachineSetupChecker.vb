@@ -242,8 +242,8 @@ Public Class MachineSetupChecker
                                 End If
 
                             Catch ex As Exception
-                                ' Rethrown errors reach the outer catch, which logs a part
-                                ' number message rather than an Auto Park one.
+                                ' Rethrown errors reach the outer catch, which logs their
+                                ' message.
                                 Throw
                             End Try
 
@@ -291,9 +291,12 @@ Public Class MachineSetupChecker
 
         Catch ex As Exception
             ' Reached on any exception in the block above, including a missing property group
-            ' or item and errors rethrown from the Auto Park checks. Only whether PartNo was
-            ' read before the failure decides between the caution and the warning.
-            If Not String.IsNullOrWhiteSpace(PartNo) Then
+            ' or item and errors rethrown from the Auto Park checks. Once both were read, the
+            ' failure's own message is logged; otherwise whether PartNo was read decides
+            ' between the caution and the warning.
+            If Version IsNot Nothing Then
+                _LogManager.Add(_PackageName, _FolderName, _TargetName, "Check PartNo in machine setup.", LogRecord.MessageTypes.Warning, ex.Message, Now)
+            ElseIf Not String.IsNullOrWhiteSpace(PartNo) Then
                 _LogManager.Add(_PackageName, _
                                         _FolderName, _
                                         _TargetName, _

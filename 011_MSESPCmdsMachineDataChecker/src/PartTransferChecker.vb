@@ -43,10 +43,8 @@ Public Class PartTransferChecker
             Dim DirectoryName As String
             DirectoryName = System.IO.Path.GetDirectoryName(_TargetPath)
 
-            ' This is a substring test on the whole directory path, so a match in any ancestor
-            ' folder name also passes. If MachineType is Nothing, Contains throws and the
-            ' exception propagates.
-            If DirectoryName.Contains(PartTransfer.MachineType) Then
+            ' The machine type must equal the parent folder's name.
+            If System.IO.Path.GetFileName(DirectoryName) = PartTransfer.MachineType Then
                 _LogManager.Add(_PackageName, _FolderName, _TargetName, "Check machine type name in template.", LogRecord.MessageTypes.Information, "Machine type name is same as parent folder.", Now)
             Else
                 _LogManager.Add(_PackageName, _FolderName, _TargetName, "Check machine type name in template.", LogRecord.MessageTypes.Warning, "Machine type name should be same as parent folder.", Now)

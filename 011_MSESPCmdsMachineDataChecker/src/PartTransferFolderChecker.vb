@@ -65,13 +65,12 @@ Public Class PartTransferFolderChecker
     Private Sub _CheckTemplateFolderName(ByVal FolderName As String)
 
         Try
-            ' The unknown test comes first, so an old name is reported as old only if it is also
-            ' in _MachineTypeNames. A name found only in _OldMachineTypeNames is reported as
-            ' unknown.
-            If Not _MachineTypeNames.Contains(FolderName) Then
-                _LogManager.Add(_PackageName, _FolderName, FolderName, "Check folder name.", LogRecord.MessageTypes.Caution, "File name is unknown machine type name.", Now)
-            ElseIf _OldMachineTypeNames.Contains(FolderName) Then
+            ' The old-name test comes first, so a name found in _OldMachineTypeNames is reported as
+            ' old, and one in neither list as unknown.
+            If _OldMachineTypeNames.Contains(FolderName) Then
                 _LogManager.Add(_PackageName, _FolderName, FolderName, "Check folder name.", LogRecord.MessageTypes.Caution, "File name is old machine type name. Please use the latest name.", Now)
+            ElseIf Not _MachineTypeNames.Contains(FolderName) Then
+                _LogManager.Add(_PackageName, _FolderName, FolderName, "Check folder name.", LogRecord.MessageTypes.Caution, "File name is unknown machine type name.", Now)
             Else
                 _LogManager.Add(_PackageName, _FolderName, FolderName, "Check folder name.", LogRecord.MessageTypes.Information, "File name is one of machine type names.", Now)
             End If

@@ -83,9 +83,10 @@ Public Class TechnologyFolderChecker
                 End If
             Next
 
-            If MachineSetups.Count > 1 Then
+            ' An odd count of three or more is not even; one is less than two.
+            If MachineSetups.Count > 1 AndAlso MachineSetups.Count Mod 2 = 0 Then
                 _LogManager.Add(_PackageName, _FolderName, "", "Check number of machine setups.", LogRecord.MessageTypes.Information, "Number of machine setups is two or more.", Date.Now)
-            ElseIf MachineSetups.Count Mod 2 > 0 Then
+            ElseIf MachineSetups.Count > 1 Then
                 _LogManager.Add(_PackageName, _FolderName, "", "Check number of machine setups.", LogRecord.MessageTypes.Warning, "Number of Machine Setup is not even.", Now)
             Else
                 _LogManager.Add(_PackageName, _FolderName, "", "Check number of machine setups.", LogRecord.MessageTypes.Warning, "Number of machine setups is less than two.", Now)

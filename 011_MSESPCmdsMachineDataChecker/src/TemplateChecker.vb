@@ -31,9 +31,11 @@ Public Class TemplateChecker
         Call _CheckFileNameFormat()
 
         ' The unit, setup, colour and KBM checks all read the active document or configuration, so
-        ' they must come after the template is opened. A failed open is only logged, and those
-        ' checks still run.
-        Call _OpenFile()
+        ' they must come after the template is opened. A failed open is logged, and those checks
+        ' are skipped.
+        If Not _OpenFile() Then
+            Return
+        End If
 
         Call _CheckUnit()
         Call _CheckMachineSetup()
@@ -55,7 +57,7 @@ Public Class TemplateChecker
 
     End Sub
 
-    Private Sub _OpenFile()
+    Private Function _OpenFile() As Boolean
         Try
             ' Marking the current document as saved treats it as unchanged before Open replaces
             ' it.
@@ -68,10 +70,12 @@ Public Class TemplateChecker
             ' Any exception from Open becomes a Warning entry and is not rethrown.
             CType(_Application, ESPRIT.IDualApplication).Open(_TargetPath)
             _LogManager.Add(_PackageName, _FolderName, _TargetName, "Check reading template.", LogRecord.MessageTypes.Information, "Template is readable.", Now)
+            Return True
         Catch ex As Exception
             _LogManager.Add(_PackageName, _FolderName, _TargetName, "Check reading template.", LogRecord.MessageTypes.Warning, "Failed to read the template.", Now)
+            Return False
         End Try
-    End Sub
+    End Function
 
     Private Sub _CheckUnit()
         Try
@@ -83,7 +87,7 @@ Public Class TemplateChecker
                 _LogManager.Add(_PackageName, _FolderName, _TargetName, "Check template unit.", LogRecord.MessageTypes.Warning, "Template Unit is different from template file name.", Now)
             End If
         Catch ex As Exception
-
+            _LogManager.Add(_PackageName, _FolderName, _TargetName, "Check template unit.", LogRecord.MessageTypes.Warning, ex.Message, Now)
         End Try
     End Sub
 
@@ -151,9 +155,9 @@ Public Class TemplateChecker
         ' Check PartName
         Dim PartName As String
         ' Each test throws with its own message and the catch logs that message as a Caution, so
-        ' only the first failed test is reported.
-        PartName = CStr(CustomProperties.Item("KBM_PartName").Value)
+        ' only the first failed test is reported. A missing property is reported the same way.
         Try
+            PartName = CStr(CustomProperties.Item("KBM_PartName").Value)
             If Not PartName.Contains("ZaldaNo") Then
                 Throw New Exception("KBM_PartName is not correct.")
             End If
@@ -184,8 +188,8 @@ Public Class TemplateChecker
 
         ' Check StandardName
         Dim StandardName As String
-        StandardName = CStr(CustomProperties.Item("KBM_StandardName").Value)
         Try
+            StandardName = CStr(CustomProperties.Item("KBM_StandardName").Value)
             ' The standard name gets a separate Try, so its result is logged even when the part
             ' name check fails.
             If Not StandardName.Contains("ZaldaNo") Then

@@ -60,9 +60,10 @@ Public Class TemplatesFolderChecker
                 End If
             Next
 
-            If NumberOfTemplate > 1 Then
+            ' An odd count of three or more is not even; one is less than two.
+            If NumberOfTemplate > 1 AndAlso NumberOfTemplate Mod 2 = 0 Then
                 _LogManager.Add(_PackageName, _FolderName, "", "Check number of templates.", LogRecord.MessageTypes.Information, "Number of templates is two or more.", Now)
-            ElseIf NumberOfTemplate Mod 2 > 0 Then
+            ElseIf NumberOfTemplate > 1 Then
                 _LogManager.Add(_PackageName, _FolderName, "", "Check number of templates.", LogRecord.MessageTypes.Warning, "Number of templates is not even.", Now)
             Else
                 _LogManager.Add(_PackageName, _FolderName, "", "Check number of templates.", LogRecord.MessageTypes.Warning, "Number of templates is less than two.", Now)

@@ -196,7 +196,7 @@ Public Module FeaturePTopUtilities
             ' The temporary set is named with the current time so it does not reuse an existing
             ' set name.
             selSets = espDoc.SelectionSets
-            selSet = selSets.Add("temp_" & Now.ToString("yyyymmddhhmmss"))
+            selSet = selSets.Add("temp_" & Now.ToString("yyyyMMddHHmmss"))
 
             ' With copies added to the set, the translated copy joins the set next to the
             ' original, and the loop below can pick it out.
@@ -216,7 +216,7 @@ Public Module FeaturePTopUtilities
                 If Result <> orgPTop.Key Then
                     CopiedPTop = selSet.Item(i)
                     ' The time suffix keeps the copy's name apart from the original's.
-                    CopiedPTop.Name = CopiedPTop.Name & "_" & Now.ToString("yyyymmddhhmmss")
+                    CopiedPTop.Name = CopiedPTop.Name & "_" & Now.ToString("yyyyMMddHHmmss")
                     Exit For
                 End If
             Next

@@ -69,6 +69,7 @@ Public Module GeometryUtilities
         Dim aElement() As EspFeature.ComFeatureElement
         Dim aGeo() As EspGeobase.ComGeoBase
         Dim aRefPoint() As EspGeobase.IComPoint
+        Dim Untrimmed As EspFeature.ComFeatureElement = Nothing
         Dim GUtil As New Esprot.GeoUtility
         Dim i As Integer
         Dim k As Integer
@@ -87,8 +88,11 @@ Public Module GeometryUtilities
                     ' are clones inserted right after it, so the pieces keep their order along the
                     ' chain.
                     aElement(0) = ComFeature.Item(ElementIndex)
+                    ' The first piece is trimmed below, so later pieces come from a copy taken
+                    ' before that.
+                    Untrimmed = aElement(0).Clone
                 Else
-                    aElement(i) = aElement(0).Clone
+                    aElement(i) = Untrimmed.Clone
                     ComFeature.Insert(ElementIndex + i, aElement(i))
                 End If
 

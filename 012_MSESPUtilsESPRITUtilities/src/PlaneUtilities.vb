@@ -33,14 +33,15 @@ Public Module PlaneUtilities
                 Plane = esprit_Planes.Add(Name)
             Else
                 ' The counter is incremented before use, so the first name tried is "11
-                ' Plane". Every failure is swallowed and the next number tried, so the loop
-                ' ends only when an Add succeeds.
+                ' Plane". A name already in use tries the next number; any other failure is
+                ' passed on.
                 i = 10
                 Do
                     Try
                         i = i + 1
                         Plane = esprit_Planes.Add(i.ToString & " Plane")
                     Catch ex As Exception
+                        If Not (From used As Esprit.Plane In esprit_Planes Where used.Name = i.ToString & " Plane").Any() Then Throw
                         Plane = Nothing
                     End Try
                 Loop Until Plane IsNot Nothing

@@ -395,9 +395,9 @@ Public MustInherit Class IStation
                 XMLReadUtilities.GetInnerText(xmlDoc, "/TurretToolHolder/Position/X", .X, True)
                 XMLReadUtilities.GetInnerText(xmlDoc, "/TurretToolHolder/Position/Y", .Y, True)
                 XMLReadUtilities.GetInnerText(xmlDoc, "/TurretToolHolder/Position/Z", .Z, True)
-                ' Uses the head's ESPRIT orientation, not the tool position frame used by
-                ' _ReadParameters.
-                _Position = _TransformESPRITWorldCoordToHeadESPRITCoord(coord)
+                ' Stored in the head's tool position frame, as _ReadParameters stores it and
+                ' _WriteParameters writes it back.
+                _Position = _TransformESPRITWorldCoordToToolPositionCoord(coord)
             End With
 
             ' Tool attach positions

@@ -365,8 +365,7 @@ Public MustInherit Class ITool
     End Sub
     ''' <summary>
     ''' Each subfolder becomes one component, and folders for which no component can be created
-    ''' are skipped. Any exception ends the load without being reported, so the list may be only
-    ''' partly filled.
+    ''' are skipped. Any exception ends the load and is passed on.
     ''' </summary>
     Protected Overridable Sub _ReadComponents(ByRef FolderPath As String)
         Try
@@ -387,6 +386,7 @@ Public MustInherit Class ITool
                 _ToolComponents.Add(ToolComponent)
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -460,6 +460,7 @@ Public MustInherit Class ITool
                 ToolComponent.Write(ToolComponentFolderPath)
             Next
         Catch ex As Exception
+            Throw
         End Try
     End Sub
     Private Sub _SetToolShift(ByRef Document As Esprit.Document)

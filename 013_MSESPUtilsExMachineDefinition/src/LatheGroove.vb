@@ -127,9 +127,8 @@ Public Class LatheGroove
                             ' points at 45° between +X and +Z: (0.7071, 0, 0.7071).
                             ToolPoint = New XYZ(1 / Math.Sqrt(2), 0, 1 / Math.Sqrt(2))
                         Else
-                            ' A non-front control edge gives (-0.7071, 0, -0.7071) in both
-                            ' holder groups, so only the front edge depends on the holder
-                            ' style.
+                            ' A non-front control edge takes the corner opposite the front
+                            ' edge's: (-0.7071, 0, -0.7071) here.
                             ToolPoint = New XYZ(-1 / Math.Sqrt(2), 0, -1 / Math.Sqrt(2))
                         End If
                     Else     'espLeft46  espRight25
@@ -138,7 +137,7 @@ Public Class LatheGroove
                             ' the X sign: (-0.7071, 0, 0.7071).
                             ToolPoint = New XYZ(-1 / Math.Sqrt(2), 0, 1 / Math.Sqrt(2))
                         Else
-                            ToolPoint = New XYZ(-1 / Math.Sqrt(2), 0, -1 / Math.Sqrt(2))
+                            ToolPoint = New XYZ(1 / Math.Sqrt(2), 0, -1 / Math.Sqrt(2))
                         End If
                     End If
 
