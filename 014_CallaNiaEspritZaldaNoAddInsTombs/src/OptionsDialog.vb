@@ -5,7 +5,6 @@ Partial Public Class OptionsDialog
     Private NumSides As Integer
 
     Private TSSides(0) As System.Windows.Forms.PropertyGrid
-    Private FirstClick As Boolean = True
 
     Public Sub New()
         MyBase.New()
@@ -19,13 +18,10 @@ Partial Public Class OptionsDialog
         If Not Integer.TryParse(Numberofsides.Text, NumSides) Then
             Return
         End If
-        ' A later click makes the grids anew for the count entered.
-        If Not FirstClick Then
-            For Each grid As PropertyGrid In TSSides
-                If grid IsNot Nothing Then grid.Dispose()
-            Next
-            FirstClick = True
-        End If
+        ' Each click makes the grids anew for the count entered.
+        For Each grid As PropertyGrid In TSSides
+            If grid IsNot Nothing Then grid.Dispose()
+        Next
         ' Zero sides gives an empty array.
         ReDim Preserve TSSides(NumSides - 1)
         ' The grids stand side by side, 350 apart, so the width grows 350 per side; for example,
@@ -33,18 +29,15 @@ Partial Public Class OptionsDialog
         ClientSize = New System.Drawing.Size(Math.Max(682, 350 * NumSides), 448)
         Dim cnt As Integer
         ' A grid for each side.
-        If FirstClick Then
-            For cnt = 1 To NumSides
-                TSSides(cnt - 1) = New PropertyGrid
-                TSSides(cnt - 1).Size = New System.Drawing.Size(300, 300)
-                appset = New SidePropertyGrid(CInt(cnt))
-                TSSides(cnt - 1).SelectedObject = appset
-                TSSides(cnt - 1).Location = New Point(25 + 350 * (cnt - 1), 100)
-                TSSides(cnt - 1).CollapseAllGridItems()
-                Me.Controls.Add(TSSides(cnt - 1))
-            Next
-            FirstClick = False
-        End If
+        For cnt = 1 To NumSides
+            TSSides(cnt - 1) = New PropertyGrid
+            TSSides(cnt - 1).Size = New System.Drawing.Size(300, 300)
+            appset = New SidePropertyGrid(CInt(cnt))
+            TSSides(cnt - 1).SelectedObject = appset
+            TSSides(cnt - 1).Location = New Point(25 + 350 * (cnt - 1), 100)
+            TSSides(cnt - 1).CollapseAllGridItems()
+            Me.Controls.Add(TSSides(cnt - 1))
+        Next
     End Sub
 
 End Class

@@ -2,9 +2,10 @@ Imports Xunit
 
 Public Class UserParameterManagerTests
 
-    Private Shared Function Open(ByVal document As String) As Host
+    Private Shared Function Open(ByVal document As String, Optional ByVal model As String = Nothing) As Host
         Esprit.Application.DataFolder = Host.Data("HostData")
         Dim connected As New Host("UserParameterManager.Connect", document)
+        If model IsNot Nothing Then connected.App.Document.LatheMachineSetup.CustomSettingStr1 = model
         connected.App.Document.ChangeMachineMode(EspritConstants.espMachiningMode.espLatheMode)
         Return connected
     End Function
@@ -55,11 +56,8 @@ Public Class UserParameterManagerTests
 
     <Fact>
     Public Sub ASetupEditedToAnNTModelWithOtherAxisLabelsGetsTheNTParameters()
-        Esprit.Application.DataFolder = Host.Data("HostData")
-        Dim connected As New Host("UserParameterManager.Connect", "parameters.xml")
+        Dim connected As Host = Open("parameters.xml", "MX")
         Dim setup As Esprit.LatheMachineSetup = connected.App.Document.LatheMachineSetup
-        setup.CustomSettingStr1 = "MX"
-        connected.App.Document.ChangeMachineMode(EspritConstants.espMachiningMode.espLatheMode)
         Assert.DoesNotContain(4038, Codes(connected, "Face").Keys)
 
         setup.CustomSettingStr1 = "NT"
