@@ -13,8 +13,8 @@ Public Class ToolBarManagerTests
         Public ReadOnly Property CommandID As Integer Implements ICommand.CommandID
         Public ReadOnly Property ScreenTip As String = "tip" Implements ICommand.ScreenTip
         Public ReadOnly Property HelpString As String = "help" Implements ICommand.HelpString
-        Public ReadOnly Property SmallBithmapFileName As String = "missing.bmp" Implements ICommand.SmallBithmapFileName
-        Public ReadOnly Property LargeBithmapFileName As String = "missing.bmp" Implements ICommand.LargeBithmapFileName
+        Public ReadOnly Property SmallBitmapFileName As String = "missing.bmp" Implements ICommand.SmallBitmapFileName
+        Public ReadOnly Property LargeBitmapFileName As String = "missing.bmp" Implements ICommand.LargeBitmapFileName
     End Class
 
     <Fact>

@@ -1,6 +1,5 @@
-Imports Esp = Esprit
 Imports EspCmds = EspritCommands
-Imports EspApp = EspritConstants
+Imports EspConst = EspritConstants
 Imports EspMenu = EspritMenus
 
 Partial Public Class ToolBarManager
@@ -23,13 +22,13 @@ Partial Public Class ToolBarManager
     Public Overridable Sub Add(ByRef Command As ICommand)
         If (Not Command Is Nothing) Then
             Dim toolBarControl As Esprit.ToolBarControl
-            toolBarControl = _ToolBar.Add(EspApp.espToolBarControl.espToolBarButton, Command.Name, Command.CommandID)
+            toolBarControl = _ToolBar.Add(EspConst.espToolBarControl.espToolBarButton, Command.Name, Command.CommandID)
             With toolBarControl
                 .ScreenTip = Command.ScreenTip
                 .HelpString = Command.HelpString
                 Try
                     ' A missing bitmap is ignored so the button is still added without an image.
-                    .SetBitmap(Command.SmallBithmapFileName, Command.LargeBithmapFileName)
+                    .SetBitmap(Command.SmallBitmapFileName, Command.LargeBitmapFileName)
                 Catch ex As Exception
                 End Try
                 .Enabled = True
@@ -52,7 +51,7 @@ Partial Public Class ToolBarManager
         Catch ex As Exception
             ' If the toolbar doesn't exist, add it otherwise continue with the existing one
             _ToolBar = ToolBars.Add(_Name)
-            _ToolBar.Dock(EspApp.espToolBarPosition.espToolcbrPositionTop)
+            _ToolBar.Dock(EspConst.espToolBarPosition.espToolcbrPositionTop)
         End Try
 
         ' Removes index 1 until the toolbar is empty, so buttons from an earlier run are not
@@ -69,7 +68,7 @@ Partial Public Class ToolBarManager
 
     End Sub
     Private Sub TryDeleteCommand(ByVal toolbarControl As Esprit.ToolBarControl)
-        If (toolbarControl.Type = EspApp.espToolBarControl.espToolBarButton) Then
+        If (toolbarControl.Type = EspConst.espToolBarControl.espToolBarButton) Then
             Try
                 _AddIn.DeleteCommand(toolbarControl.Command)
             Catch ex As Exception
@@ -103,10 +102,10 @@ Partial Public Class ToolBarManager
                 _ToolBarsSubMenu.Remove(_Name)
             Catch ex As Exception
             End Try
-            _ToolBarsSubMenu.Add(EspApp.espMenuItemType.espMenuSeparator, Type.Missing, Type.Missing, _ToolBarsSubMenu.Count - 1)
+            _ToolBarsSubMenu.Add(EspConst.espMenuItemType.espMenuSeparator, Type.Missing, Type.Missing, _ToolBarsSubMenu.Count - 1)
             ' Count is read again after the separator is added, so both positions come from the
             ' current size. With 5 items, the separator goes at 4 and the entry at 5.
-            _ToolBarMenuItem = _ToolBarsSubMenu.Add(EspApp.espMenuItemType.espMenuCommand, _Name, _CommandID, _ToolBarsSubMenu.Count - 1)
+            _ToolBarMenuItem = _ToolBarsSubMenu.Add(EspConst.espMenuItemType.espMenuCommand, _Name, _CommandID, _ToolBarsSubMenu.Count - 1)
         End If
         
     End Sub
@@ -171,7 +170,7 @@ Partial Public Class ToolBarManager
             For i = .Count To 1 Step -1
                 subMenuItem = .Item(i)
 
-                If ((subMenuItem.Type = EspApp.espMenuItemType.espMenuSubMenu)) Then
+                If ((subMenuItem.Type = EspConst.espMenuItemType.espMenuSubMenu)) Then
 
                     subMenu = subMenuItem.SubMenu
                     With subMenu
@@ -206,10 +205,10 @@ Partial Public Class ToolBarManager
             For i = (.Count - 1) To 1 Step -1
                 menuItem = .Item(i)
 
-                If (menuItem.Type = EspApp.espMenuItemType.espMenuSeparator) Then
+                If (menuItem.Type = EspConst.espMenuItemType.espMenuSeparator) Then
                     nextMenuItem = .Item(i + 1)
 
-                    If (nextMenuItem.Type = EspApp.espMenuItemType.espMenuSeparator) Then
+                    If (nextMenuItem.Type = EspConst.espMenuItemType.espMenuSeparator) Then
                         .Remove(i + 1)
                     End If
                 End If

@@ -4,6 +4,6 @@ Public Interface ICommand
     ReadOnly Property CommandID As Integer
     ReadOnly Property ScreenTip As String
     ReadOnly Property HelpString As String
-    ReadOnly Property SmallBithmapFileName As String
-    ReadOnly Property LargeBithmapFileName As String
+    ReadOnly Property SmallBitmapFileName As String
+    ReadOnly Property LargeBitmapFileName As String
 End Interface
