@@ -8,7 +8,7 @@ Imports System.IO
 
 Friend Class ToolBarHelper
 
-  Private ReadOnly AssemblyName As String = System.Reflection.Assembly.GetExecutingAssembly.GetName.Name.ToString
+  Private ReadOnly AssemblyName As String = Assembly.GetExecutingAssembly.GetName.Name
   Private ReadOnly RootNamespace As String = "CallaNia.EspritAddIns.MillCutOff"
 
   Private app As ESPRIT.Application
@@ -94,7 +94,7 @@ Friend Class ToolBarHelper
 
   End Sub
 
-  Friend Sub AddToolbarSeperator(ByRef TB As ESPRIT.ToolBar, ByVal Position As Integer)
+  Friend Sub AddToolbarSeparator(ByRef TB As ESPRIT.ToolBar, ByVal Position As Integer)
     ' Same rule as buttons: a negative position appends.
     If Position >= 0 Then
       TB.AddSeparator(Position)
