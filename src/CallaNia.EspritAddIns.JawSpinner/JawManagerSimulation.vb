@@ -92,7 +92,7 @@ Partial Public Class JawManager
         If fullSimu Is Nothing Then Return
 
         For spindleId As Integer = 1 To spindleCount
-            StopSpinningJaws1(spindleId)
+            StopSpinningJawsOfSpindle(spindleId)
             RemoveSpinningJawFixtures(spindleId)
         Next
         If originalFireOnSimulateToolPathItem.HasValue Then

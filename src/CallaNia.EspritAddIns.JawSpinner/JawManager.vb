@@ -139,7 +139,7 @@ Partial Public Class JawManager
 #Region " Jaw Spinning Fixture Variables "
 
     ''' <summary>
-    ''' Nothing for a spindle whose spinning fixtures are not built. SpinJaws1 builds them only
+    ''' Nothing for a spindle whose spinning fixtures are not built. SpinJawsOfSpindle builds them only
     ''' while this is Nothing.
     ''' </summary>
     Private spinningJaws As List(Of SimuFixture)()
@@ -398,7 +398,7 @@ Partial Public Class JawManager
                         ' DrillAtToolChange also skips queuing.
                         If Not .HasClCode(CL.TechToolDescription) Then Exit Sub
                         If .HasClCode(CL.DrillAtToolChange) AndAlso
-                            Not CBool(CType(.Parameter(CStr(CL.DrillAtToolChange)), Parameter).Value) Then _
+                            Not CBool(.Parameter(CStr(CL.DrillAtToolChange)).Value) Then _
                             Exit Sub
 
                         ' A tool already queued by OnSimulateTool is preferred, so its entry is
@@ -411,7 +411,7 @@ Partial Public Class JawManager
                             If tool IsNot Nothing Then toolId = tool.ToolID
                         End If
                         If tool IsNot Nothing Then
-                            Dim spindleId As Integer = CInt(CType(.Parameter(CStr(CL.JawSpindleId)), Parameter).Value)
+                            Dim spindleId As Integer = CInt(.Parameter(CStr(CL.JawSpindleId)).Value)
                             QueueTool(technology, spindleId, tool, toolId, True)
                         End If
                     End With
@@ -561,7 +561,7 @@ Partial Public Class JawManager
         ' A cancelled tool is dropped from every spindle's queue.
         Dim spindleId As Integer
         For spindleId = 1 To spindleCount
-            TryDequequeTool(spindleId, toolId)
+            TryDequeueTool(spindleId, toolId)
         Next
 
     End Sub
@@ -713,7 +713,7 @@ Partial Public Class JawManager
     ''' <param name="technology">Technology that specifies the spindle ID.</param>
     ''' <returns>The spindle ID.</returns>
     Private Function GetSpindleId(technology As Technology) As Integer
-        Return CInt(CType(technology.Parameter(CStr(CL.JawSpindleId)), Parameter).Value)
+        Return CInt(technology.Parameter(CStr(CL.JawSpindleId)).Value)
     End Function
 
     ''' <summary>
@@ -724,7 +724,7 @@ Partial Public Class JawManager
     Private Function GetSpindleSpeedRPM(technology As Technology) As Integer
         ' The value comes from the CL.Dwell parameter, rounded by CInt, so the technology must
         ' carry that parameter.
-        Return CInt(CType(technology.Parameter(CStr(CL.Dwell)), Parameter).Value)
+        Return CInt(technology.Parameter(CStr(CL.Dwell)).Value)
     End Function
 
     Private Function IsDefaultJaw(simuSolidKey As String, ByRef returnSpindleNumber As Integer) As Boolean
@@ -863,7 +863,7 @@ Partial Public Class JawManager
             Dim removeSpindleId As Integer
             For removeSpindleId = 1 To spindleCount
                 If removeSpindleId <> spindleId Then
-                    TryDequequeTool(removeSpindleId, toolId)
+                    TryDequeueTool(removeSpindleId, toolId)
                 End If
             Next
 
@@ -939,7 +939,7 @@ Partial Public Class JawManager
 
     End Sub
 
-    Private Sub TryDequequeTool(spindleId As Integer, toolId As String)
+    Private Sub TryDequeueTool(spindleId As Integer, toolId As String)
         With toolQueue(spindleId)
 
             If .Any(Function(entry As KeyValuePair(Of String, Boolean?)) _
@@ -983,10 +983,10 @@ Partial Public Class JawManager
 
         Dim spindleId As Integer
         For spindleId = 1 To spindleCount
-            ' Removing first sets spinningJaws to Nothing, so SpinJaws1 rebuilds the fixtures
+            ' Removing first sets spinningJaws to Nothing, so SpinJawsOfSpindle rebuilds the fixtures
             ' instead of only re-enabling them.
             RemoveSpinningJawFixtures(spindleId)
-            SpinJaws1(spindleId)
+            SpinJawsOfSpindle(spindleId)
         Next
 
     End Sub
@@ -995,7 +995,7 @@ Partial Public Class JawManager
 
         Dim spindleId As Integer = GetSpindleId(technology)
         RemoveSpinningJawFixtures(spindleId)
-        SpinJaws1(spindleId)
+        SpinJawsOfSpindle(spindleId)
 
     End Sub
 
@@ -1077,17 +1077,17 @@ Partial Public Class JawManager
     Private Sub SpinJaws(spindleId As Integer)
         ' With synced spindles, every spindle follows.
         If Not spindlesSynced Then
-            SpinJaws1(spindleId)
+            SpinJawsOfSpindle(spindleId)
         Else
-            Dim spindleId1 As Integer
-            For spindleId1 = 1 To spindleCount
-                SpinJaws1(spindleId1)
+            Dim syncedSpindleId As Integer
+            For syncedSpindleId = 1 To spindleCount
+                SpinJawsOfSpindle(syncedSpindleId)
             Next
         End If
 
     End Sub
 
-    Private Sub SpinJaws1(spindleId As Integer)
+    Private Sub SpinJawsOfSpindle(spindleId As Integer)
 
         ' Fixtures are built only once. Until they are removed, later calls only re-enable them.
         If spinningJaws(spindleId) Is Nothing Then
@@ -1102,12 +1102,12 @@ Partial Public Class JawManager
 
                 If chuckAssembly(spindleId) Is Nothing Then
 
-                    Dim chuckAssembly0 As ISimuAssembly = Nothing
+                    Dim parentAssembly As ISimuAssembly = Nothing
                     ' The grandparent of the assembly holding the clamp becomes the chuck
                     ' assembly, and its Parent is the axis the jaw is revolved about.
-                    If TryGetParentAssembly(defaultJawClamp(spindleId), chuckAssembly0) Then
+                    If TryGetParentAssembly(defaultJawClamp(spindleId), parentAssembly) Then
 
-                        TryGetParentAssembly(chuckAssembly0, chuckAssembly(spindleId))
+                        TryGetParentAssembly(parentAssembly, chuckAssembly(spindleId))
 
                     End If
 
@@ -1138,10 +1138,10 @@ Partial Public Class JawManager
 
                     If chuckAssembly(spindleId) Is Nothing Then
 
-                        Dim chuckAssembly0 As ISimuAssembly = Nothing
-                        If TryGetParentAssembly(fixture, chuckAssembly0) Then
+                        Dim parentAssembly As ISimuAssembly = Nothing
+                        If TryGetParentAssembly(fixture, parentAssembly) Then
 
-                            TryGetParentAssembly(chuckAssembly0, chuckAssembly(spindleId))
+                            TryGetParentAssembly(parentAssembly, chuckAssembly(spindleId))
 
                         End If
 
@@ -1200,12 +1200,12 @@ Partial Public Class JawManager
                     chuckSimuSolids(fixtureKey) = fixture
                     If chuckAssembly(spindleId) Is Nothing Then
 
-                        Dim chuckAssembly0 As ISimuAssembly = Nothing
+                        Dim parentAssembly As ISimuAssembly = Nothing
                         ' For base solids the direct containing assembly is used, not its
                         ' grandparent.
-                        If TryGetParentAssembly(fixture, chuckAssembly0) Then
+                        If TryGetParentAssembly(fixture, parentAssembly) Then
 
-                            chuckAssembly(spindleId) = chuckAssembly0
+                            chuckAssembly(spindleId) = parentAssembly
 
                         End If
 
@@ -1232,11 +1232,11 @@ Partial Public Class JawManager
     ''' </remarks>
     Private Sub StopSpinningJaws(spindleId As Integer)
         If Not spindlesSynced Then
-            StopSpinningJaws1(spindleId)
+            StopSpinningJawsOfSpindle(spindleId)
         Else
-            Dim spindleId1 As Integer
-            For spindleId1 = 1 To spindleCount
-                StopSpinningJaws1(spindleId1)
+            Dim syncedSpindleId As Integer
+            For syncedSpindleId = 1 To spindleCount
+                StopSpinningJawsOfSpindle(syncedSpindleId)
             Next
         End If
     End Sub
@@ -1251,7 +1251,7 @@ Partial Public Class JawManager
     ''' <item>Enables static jaw solids for given spindle used in simulation.</item>
     ''' </list>
     ''' </remarks>
-    Private Sub StopSpinningJaws1(spindleId As Integer)
+    Private Sub StopSpinningJawsOfSpindle(spindleId As Integer)
         ToggleSpinningJaws(spindleId, False)
     End Sub
     Private Sub ToggleStaticJaws(spindleId As Integer, Optional enable As Boolean = True)
@@ -1327,7 +1327,7 @@ Partial Public Class JawManager
                                     item.Equals(True)) Then
 
             For spindleID = 1 To spindleCount
-                SpinJaws1(spindleID)
+                SpinJawsOfSpindle(spindleID)
             Next
 
         ElseIf shouldBeSpinning.Skip(1).All(Function(item As Boolean?) _
@@ -1335,7 +1335,7 @@ Partial Public Class JawManager
 
 
             For spindleId = 1 To spindleCount
-                StopSpinningJaws1(spindleId)
+                StopSpinningJawsOfSpindle(spindleId)
             Next
 
         End If
@@ -1405,9 +1405,9 @@ Partial Public Class JawManager
         For spindleId = 1 To spindleCount
 
             If shouldBeSpinning(spindleId).Equals(True) Then
-                SpinJaws1(spindleId)
+                SpinJawsOfSpindle(spindleId)
             ElseIf shouldBeSpinning(spindleId).Equals(False) Then
-                StopSpinningJaws1(spindleId)
+                StopSpinningJawsOfSpindle(spindleId)
             End If
 
         Next
