@@ -65,7 +65,7 @@ Partial Public Class UserParameterManager
                     isNTModel = (activeModelName = "NT" OrElse activeModelName = "NTX")
                     supportCAxisOnly = Not supportAllRotaryAxes.Contains(activeModelName)
 
-                    UpdateallAvailableRotaryAxesLathe()
+                    UpdateAllAvailableRotaryAxesLathe()
                     UpdateOperations()
                 ElseIf machineMode <> EspritConstants.espMachiningMode.espMillTurnMode Then
                     If Not Connect.ZaldaNoMachineDataManager.IsZaldaNoModel(millMachineSetup, activeModelName, Nothing) Then
@@ -78,7 +78,7 @@ Partial Public Class UserParameterManager
 
                     isNTModel = False
 
-                    UpdateallAvailableRotaryAxesMill()
+                    UpdateAllAvailableRotaryAxesMill()
                     UpdateOperations()
                 End If
 
@@ -126,7 +126,7 @@ Partial Public Class UserParameterManager
             ' operations with this flag.
             isNTModel = (activeModelName = "NT" OrElse activeModelName = "NTX")
 
-            UpdateallAvailableRotaryAxesLathe()
+            UpdateAllAvailableRotaryAxesLathe()
 
             If Not ClfileOutputHandlersAdded Then
                 TryAddClfileOutputHandlers()
@@ -157,7 +157,7 @@ Partial Public Class UserParameterManager
         supportCAxisOnly = False
 
         If Connect.ZaldaNoMachineDataManager.IsZaldaNoModel(millMachineSetup, activeModelName, Nothing) Then
-            UpdateallAvailableRotaryAxesMill()
+            UpdateAllAvailableRotaryAxesMill()
 
             If Not ClfileOutputHandlersAdded Then
                 TryAddClfileOutputHandlers()
@@ -218,13 +218,11 @@ Partial Public Class UserParameterManager
 
         Dim subGroups(2) As ESPRIT.TechPageGUI.SubGroup
 
-        ' 4038 and 4081 are CL_.FinishCuttingMode and CL_.Platter. 193 and 527 are the keys this
-        ' class uses for the feed-unit and length-compensation codes.
-        Dim hasFeedUnitCLCode = HasCLCodeUserAdded(193)
-        Dim hasFinishCuttingModeCLCode = HasCLCodeUserAdded(4038)
-        Dim hasLengthCompRegisterCLCode = HasCLCodeUserAdded(527)
+        Dim hasFeedUnitCLCode = HasCLCodeUserAdded(CLCodes.CL.FEED_UNIT)
+        Dim hasFinishCuttingModeCLCode = HasCLCodeUserAdded(CL_.FinishCuttingMode)
+        Dim hasLengthCompRegisterCLCode = HasCLCodeUserAdded(CLCodes.CL.LENOFF_REG)
         ' The platter field is shown only while the AddPlatter setting is on.
-        Dim hasPlatterCLCode = My.Settings.AddPlatter AndAlso HasCLCodeUserAdded(4081)
+        Dim hasPlatterCLCode = My.Settings.AddPlatter AndAlso HasCLCodeUserAdded(CL_.Platter)
 
         If hasFeedUnitCLCode OrElse hasFinishCuttingModeCLCode OrElse hasLengthCompRegisterCLCode OrElse hasPlatterCLCode Then
             subGroups(0) = TechPageUtilities.AddSubGroup(ixraRexGroup, "CuttingConditions", My.Resources.Resources.CuttingConditionsGroup)
@@ -368,7 +366,7 @@ Partial Public Class UserParameterManager
                     .AddClCode(CLCodes.CL.LENOFF_REG, EspritConstants.espTechnologyCodeType.espTechnologyInteger, "LengthCompRegister").Value = 0
                 End If
 
-                SetCaption(.Item("527"), My.Resources.LengthCompRegisterCaption)
+                SetCaption(.Item(CStr(CLCodes.CL.LENOFF_REG)), My.Resources.LengthCompRegisterCaption)
             End If
 
             ' The feed unit is added for drilling on NT models, or, while AddFeedUnit is on, when
@@ -382,10 +380,10 @@ Partial Public Class UserParameterManager
                     .AddClCode(CLCodes.CL.FEED_UNIT, EspritConstants.espTechnologyCodeType.espTechnologyEnumeration, "FeedUnit").Value = EspritConstants.espFeedUnit.espFPM
                 End If
 
-                SetCaption(.Item("193"), My.Resources.FeedUnitCaption)
+                SetCaption(.Item(CStr(CLCodes.CL.FEED_UNIT)), My.Resources.FeedUnitCaption)
             Else
                 If .HasClCode(CLCodes.CL.FEED_UNIT) Then
-                    SetCaption(.Item("193"), My.Resources.FeedUnitCaption)
+                    SetCaption(.Item(CStr(CLCodes.CL.FEED_UNIT)), My.Resources.FeedUnitCaption)
                 End If
             End If
         End With
@@ -731,7 +729,7 @@ Partial Public Class UserParameterManager
         End If
     End Function
 
-    Private Sub UpdateallAvailableRotaryAxesLathe()
+    Private Sub UpdateAllAvailableRotaryAxesLathe()
         ' The current labels become the previous ones before they are recomputed. On the first
         ' call the previous list is Nothing, so no comparison is made.
         allAvailableRotaryAxesLabels(0) = allAvailableRotaryAxesLabels(1)
@@ -744,7 +742,7 @@ Partial Public Class UserParameterManager
         End If
     End Sub
 
-    Private Sub UpdateallAvailableRotaryAxesMill()
+    Private Sub UpdateAllAvailableRotaryAxesMill()
         allAvailableRotaryAxesLabels(0) = allAvailableRotaryAxesLabels(1)
 
         allAvailableRotaryAxes = GetRotaryAxes(DirectCast(millMachineSetup, Esprit.IMillMachineSetup))
