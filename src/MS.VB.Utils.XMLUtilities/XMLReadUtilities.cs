@@ -1,5 +1,4 @@
 using System;
-using Microsoft.VisualBasic;
 using Microsoft.VisualBasic.CompilerServices;
 using System.Xml;
 using System.IO;
@@ -33,13 +32,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (Node == null)
                     throw new Exception();
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml.ToString());
-                ProjectData.ClearProjectError();
+                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml);
             }
         }
 
@@ -56,13 +52,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (NodeList == null)
                     throw new Exception();
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml.ToString());
-                ProjectData.ClearProjectError();
+                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml);
             }
         }
 
@@ -79,13 +72,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (Node == null)
                     throw new Exception();
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to get " + xPath + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -98,13 +88,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (NodeList == null)
                     throw new Exception();
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to get " + xPath + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -119,13 +106,10 @@ namespace MS.VB.Utils.XMLUtilities
             {
                 Value = xmlNode.Attributes.GetNamedItem(Name).Value;
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to get " + Name + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -141,13 +125,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (!string.IsNullOrWhiteSpace(sValue))
                     Value = int.Parse(sValue, System.Globalization.CultureInfo.InvariantCulture);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to get " + Name + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -162,13 +143,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (!string.IsNullOrWhiteSpace(sValue))
                     Value = double.Parse(sValue, System.Globalization.CultureInfo.InvariantCulture);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to get " + Name + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -183,13 +161,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (!string.IsNullOrWhiteSpace(sValue))
                     Value = bool.Parse(sValue);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to get " + Name + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -209,13 +184,10 @@ namespace MS.VB.Utils.XMLUtilities
                     throw new Exception();
                 GetInnerText(ref Node, ref Value, DisableError);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml.ToString());
-                ProjectData.ClearProjectError();
+                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml);
             }
         }
 
@@ -228,13 +200,10 @@ namespace MS.VB.Utils.XMLUtilities
                     throw new Exception();
                 Value = xmlNode.InnerText;
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to get value in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -249,13 +218,10 @@ namespace MS.VB.Utils.XMLUtilities
                     throw new Exception();
                 GetInnerText(ref Node, ref Value, DisableError);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml.ToString());
-                ProjectData.ClearProjectError();
+                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml);
             }
         }
 
@@ -271,13 +237,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (!string.IsNullOrWhiteSpace(xmlNode.InnerText))
                     Value = int.Parse(xmlNode.InnerText, System.Globalization.CultureInfo.InvariantCulture);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to get value in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -292,13 +255,10 @@ namespace MS.VB.Utils.XMLUtilities
                     throw new Exception();
                 GetInnerText(ref Node, ref Value, DisableError);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
-                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml.ToString());
-                ProjectData.ClearProjectError();
+                    throw new Exception("Failed to get " + xPath + " in " + xmlDocument.OuterXml);
             }
         }
 
@@ -312,13 +272,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (!string.IsNullOrWhiteSpace(xmlNode.InnerText))
                     Value = double.Parse(xmlNode.InnerText, System.Globalization.CultureInfo.InvariantCulture);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to get value in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -328,25 +285,21 @@ namespace MS.VB.Utils.XMLUtilities
         /// </summary>
         public static bool IsBroken(string filePath)
         {
-            bool Function = false;
+            bool isBroken = false;
             XmlDocument xmlDocument = new XmlDocument();
             // With no resolver, external DTDs and entities are not fetched during the check.
             xmlDocument.XmlResolver = null;
-            Function = false;
             try
             {
                 if (!File.Exists(filePath))
                     throw new Exception();
                 xmlDocument.Load(filePath);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
-                Function = true;
-                ProjectData.ClearProjectError();
+                isBroken = true;
             }
-            return Function;
+            return isBroken;
         }
 
         /// <summary>
@@ -355,21 +308,18 @@ namespace MS.VB.Utils.XMLUtilities
         /// </summary>
         public static string GetFilePath(ref XmlDocument xmlDocument)
         {
-            string Function = null;
+            string filePath = null;
             try
             {
                 if (xmlDocument == null)
-                    return Function;
+                    return filePath;
                 ConfigXmlDocument cXmlDocument = (ConfigXmlDocument)xmlDocument;
-                Function = cXmlDocument.Filename;
+                filePath = cXmlDocument.Filename;
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
-                ProjectData.ClearProjectError();
             }
-            return Function;
+            return filePath;
         }
     }
 }

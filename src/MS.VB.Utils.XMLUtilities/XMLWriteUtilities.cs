@@ -26,13 +26,10 @@ namespace MS.VB.Utils.XMLUtilities
                 // from xmlDocument, which must own xmlNode, or Append throws.
                 xmlNode.Attributes.Append(Attribute);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to set " + Name + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -44,13 +41,10 @@ namespace MS.VB.Utils.XMLUtilities
                 Attribute.Value = Value.ToString(System.Globalization.CultureInfo.InvariantCulture);
                 xmlNode.Attributes.Append(Attribute);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to set " + Name + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -64,13 +58,10 @@ namespace MS.VB.Utils.XMLUtilities
                 Attribute.Value = Math.Round(Value, 6).ToString(System.Globalization.CultureInfo.InvariantCulture);
                 xmlNode.Attributes.Append(Attribute);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to set " + Name + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -83,13 +74,10 @@ namespace MS.VB.Utils.XMLUtilities
                 Attribute.Value = Value.ToString();
                 xmlNode.Attributes.Append(Attribute);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to set " + Name + " in " + xmlNode?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -103,13 +91,10 @@ namespace MS.VB.Utils.XMLUtilities
                 // node.
                 xmlElement.InnerText = Value;
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to set value in " + xmlElement?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -123,13 +108,10 @@ namespace MS.VB.Utils.XMLUtilities
                 // element text match, for example 0.1 + 0.2 is written as "0.3".
                 xmlElement.InnerText = Math.Round(Value, 6).ToString(System.Globalization.CultureInfo.InvariantCulture);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to set value in " + xmlElement?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -141,13 +123,10 @@ namespace MS.VB.Utils.XMLUtilities
                     throw new Exception();
                 xmlElement.InnerText = Value.ToString(System.Globalization.CultureInfo.InvariantCulture);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to set value in " + xmlElement?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -159,13 +138,10 @@ namespace MS.VB.Utils.XMLUtilities
                     throw new Exception();
                 xmlElement.InnerText = Value.ToString();
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to set value in " + xmlElement?.OuterXml);
-                ProjectData.ClearProjectError();
             }
         }
 
@@ -183,13 +159,10 @@ namespace MS.VB.Utils.XMLUtilities
                 if (Node != null)
                     Node.ParentNode.RemoveChild(Node);
             }
-            catch (Exception ex)
+            catch (Exception)
             {
-                ProjectData.SetProjectError(ex);
-                Exception except2 = ex;
                 if (DisableError == false)
                     throw new Exception("Failed to delete " + xPath);
-                ProjectData.ClearProjectError();
             }
         }
     }
