@@ -208,11 +208,11 @@ Public Class PCStrategy
     Private Sub _CleanupOldDataFromE20011ToE2012_PartTransfer()
         Try
 
-            Dim strCustomSettingsPath As String = IO.Path.Combine(PathUtilities.GetDataFolder("Technology"), "Part Transfer")
+            Dim strPartTransferPath As String = IO.Path.Combine(PathUtilities.GetDataFolder("Technology"), "Part Transfer")
 
-            If IO.Directory.Exists(strCustomSettingsPath) = False Then Exit Sub
+            If IO.Directory.Exists(strPartTransferPath) = False Then Exit Sub
 
-            Dim PartTransferFolder As New FolderEx(strCustomSettingsPath)
+            Dim PartTransferFolder As New FolderEx(strPartTransferPath)
             Dim listSubFolders As New List(Of IElement)
 
             PartTransferFolder.GetSubFolders(listSubFolders)

@@ -15,12 +15,12 @@ Public Class MAPPSStrategy
     Public Overrides Function GetExportFolderName() As String
 
         Dim Folder As String = vbNullString
-        Dim EDSIGUI As FolderBrowserDialogEx
+        Dim folderDialog As FolderBrowserDialogEx
         Try
-            EDSIGUI = New FolderBrowserDialogEx()
+            folderDialog = New FolderBrowserDialogEx()
 
-            If EDSIGUI.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-                Folder = EDSIGUI.SelectedPath
+            If folderDialog.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+                Folder = folderDialog.SelectedPath
             End If
         Catch ex As Exception
             Throw
@@ -31,12 +31,12 @@ Public Class MAPPSStrategy
 
     Public Overrides Function GetImportFileName() As String
         Dim File As String = vbNullString
-        Dim EDSIGUI As OpenFileDialogEx
+        Dim fileDialog As OpenFileDialogEx
         Try
-            EDSIGUI = New OpenFileDialogEx()
-            EDSIGUI.Filter = ".cab"
-            If EDSIGUI.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-                File = EDSIGUI.FileName
+            fileDialog = New OpenFileDialogEx()
+            fileDialog.Filter = ".cab"
+            If fileDialog.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+                File = fileDialog.FileName
             End If
         Catch ex As Exception
             Throw
