@@ -62,10 +62,8 @@ Public NotInheritable Class Connect
             ' Assigning no value leaves the stored language as it is; any other value is saved
             ' straight away.
             If value.HasValue Then
-                Dim settings As My.MySettings = My.Settings
-
-                settings.PreviousLanguage = CStr(value.Value)
-                settings.Save()
+                My.Settings.PreviousLanguage = CStr(value.Value)
+                My.Settings.Save()
             End If
         End Set
     End Property
