@@ -163,11 +163,10 @@ Public Class ComFeatureDataBrowsable
     Public Shared DisplayIndices As New Dictionary(Of String, Integer) From {{"Index", 0}, {"ElementType", 1}, {"OpenEdge", 2}}
 
     Public Sub New(ByVal comFeature As EspritFeatures.IComFeature)
-        Dim origComFeature = comFeature
         ' Feature elements are indexed from 1 to Count. A feature with no elements gives an
         ' empty list.
-        For index As Integer = 1 To origComFeature.Count
-            ElementList.Add(New ComFeatureElementDataBrowsable(index, origComFeature(index)))
+        For index As Integer = 1 To comFeature.Count
+            ElementList.Add(New ComFeatureElementDataBrowsable(index, comFeature(index)))
         Next
     End Sub
 End Class
@@ -332,11 +331,10 @@ Public Class DraftConicComFeatureData
     Public Shared DisplayIndices As New Dictionary(Of String, Integer) From {{"Index", 0}, {"ElementType", 1}, {"LandOffsetStart", 2}, {"LandOffsetEnd", 3}, {"TaperAngleStart", 4}, {"TaperAngleEnd", 5}, {"RadiusStyle", 6}}
 
     Public Sub New(ByVal comFeature As EspritFeatures.IComFeature)
-        Dim origComFeature = comFeature
         ' Feature elements are indexed from 1 to Count. A feature with no elements gives an
         ' empty list.
-        For index As Integer = 1 To origComFeature.Count
-            ElementList.Add(New DraftConicFeatureElementDataBrowsable(index, origComFeature(index)))
+        For index As Integer = 1 To comFeature.Count
+            ElementList.Add(New DraftConicFeatureElementDataBrowsable(index, comFeature(index)))
         Next
     End Sub
 End Class
