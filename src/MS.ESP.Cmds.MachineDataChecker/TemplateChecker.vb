@@ -108,10 +108,10 @@ Public Class TemplateChecker
     Private Sub _CheckColors()
 
         ' Check background
-        Dim FancyConfiguration As ESPRIT.Configuration
-        FancyConfiguration = CType(_Application, ESPRIT.IDualApplication).Configuration
+        Dim ApplicationConfiguration As ESPRIT.Configuration
+        ApplicationConfiguration = CType(_Application, ESPRIT.IDualApplication).Configuration
 
-        With FancyConfiguration
+        With ApplicationConfiguration
 
             ' Each colour is compared with an exact value. Any mismatch is a Caution, not a
             ' Warning.

@@ -56,7 +56,7 @@ Public Class TurretHoldersFolderChecker
 
     Private Function _IsLBB() As Boolean
         Dim iRes As Boolean = False
-        Dim iFS() As String
+        Dim iFiles() As String
         Try
             'get Technology Folder
             Dim iTechFldr = PathUtilities.PathUtilities.GetDataFolder("Technology")
@@ -65,12 +65,12 @@ Public Class TurretHoldersFolderChecker
                 Exit Try
             End If
             '''' not: files only...!!!
-            iFS = Directory.GetFiles(iTechFldr)
-            For Each [iF] As String In iFS
+            iFiles = Directory.GetFiles(iTechFldr)
+            For Each iFile As String In iFiles
                 ' The extension compare is case-sensitive, so ".EMS" does not match. "LBB" is
                 ' searched in the full path, folder part included.
-                If Path.GetExtension([iF]) = ".ems" AndAlso
-                [iF].Contains("LBB") Then
+                If Path.GetExtension(iFile) = ".ems" AndAlso
+                iFile.Contains("LBB") Then
                     Return True
                 End If
             Next

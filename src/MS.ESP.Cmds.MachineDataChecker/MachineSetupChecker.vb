@@ -73,7 +73,7 @@ Public Class MachineSetupChecker
             _CheckLatheMachineTurretRadialOutput()
             _CheckLatheMachineTurretStationToolPosition()
             _CheckLatheMachineRTCPCoordinateMode()
-            _ChecklatheMachineAxisFeedrateMode()
+            _CheckLatheMachineAxisFeedrateMode()
             _CheckLatheMachineRotaryRetractMovement()
             _CheckLatheMachineName()
             _CheckLatheMachineTemplates()
@@ -939,16 +939,16 @@ Public Class MachineSetupChecker
     ''' exception returns False, so the caller then runs the lathe form of its check.
     ''' </summary>
     Private Function _IsMillMachineTurningMode() As Boolean
-        Dim isNMH As Boolean = False
+        Dim isMillMachineTurningMode As Boolean = False
         Try
             Dim machineSetup As Esprit.LatheMachineSetup = _Application.Document.LatheMachineSetup
             If machineSetup.CustomSettingStr1.Contains("NMV") OrElse machineSetup.CustomSettingStr1.Contains("NMH") Then
-                isNMH = True
+                isMillMachineTurningMode = True
             End If
         Catch ex As Exception
 
         End Try
-        Return isNMH
+        Return isMillMachineTurningMode
     End Function
 
     ''' <summary>
@@ -983,7 +983,7 @@ Public Class MachineSetupChecker
     ''' <summary>
     ''' Checks whether Axial feedrate mode is axial only movement.
     ''' </summary>
-    Private Sub _ChecklatheMachineAxisFeedrateMode()
+    Private Sub _CheckLatheMachineAxisFeedrateMode()
         Try
             If _Application.Document.LatheMachineSetup.AxialFeedrateMode = EspritConstants.espAxialFeedrateMode.espAxialOnStraightMovement Then
                 _LogManager.Add(_PackageName, _
