@@ -54,15 +54,11 @@ Public Class MachineSetupUtilities
     ''' if reading the setup throws.
     ''' </summary>
     Public Overloads Shared Function GetPostTypeName(ByRef Document As Esprit.Document) As String
-        Dim latheMachineSetup As Esprit.LatheMachineSetup
-        Dim millMachineSetup As Esprit.MillMachineSetup
         GetPostTypeName = Nothing
         Try
             If Document.MachiningType = espConst.espMachiningType.espMilling Then
-                millMachineSetup = Document.MillMachineSetup
                 GetPostTypeName = GetPostTypeName(Document.MillMachineSetup)
             Else
-                latheMachineSetup = Document.LatheMachineSetup
                 GetPostTypeName = GetPostTypeName(Document.LatheMachineSetup)
             End If
         Catch ex As Exception

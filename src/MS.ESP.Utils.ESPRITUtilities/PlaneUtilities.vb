@@ -63,17 +63,17 @@ Public Module PlaneUtilities
                               ByRef Plane As Esprit.Plane)
         Dim esprit_Planes As Esprit.Planes
         Dim esprit_Plane() As Esprit.Plane
-        Dim nbcl As Integer
+        Dim lastPlaneIndex As Integer
         Dim planeNumber As Integer
 
         Try
             esprit_Planes = espDoc.Planes
 
             ' The Planes collection is 1-based while the local array is 0-based, hence the +1.
-            ' With no planes, nbcl is -1 and the loop does not run.
-            nbcl = esprit_Planes.Count - 1
-            ReDim esprit_Plane(nbcl)
-            For planeNumber = 0 To nbcl
+            ' With no planes, lastPlaneIndex is -1 and the loop does not run.
+            lastPlaneIndex = esprit_Planes.Count - 1
+            ReDim esprit_Plane(lastPlaneIndex)
+            For planeNumber = 0 To lastPlaneIndex
                 esprit_Plane(planeNumber) = esprit_Planes.Item(planeNumber + 1)
                 If esprit_Plane(planeNumber).IsWork Then
                     If IsEqual(esprit_Plane(planeNumber).Wx, Wx, defaultSystemToleranceValue) Then
@@ -104,26 +104,26 @@ Public Module PlaneUtilities
                                Optional IsView As Boolean = False)
         Dim esprit_Planes As Esprit.Planes
         Dim esprit_Plane() As Esprit.Plane
-        Dim nbcl As Integer
+        Dim lastPlaneIndex As Integer
         Dim planeNumber As Integer
-        Dim bPlaneFouded As Boolean
+        Dim bPlaneFound As Boolean
         Try
             esprit_Planes = espDoc.Planes
 
-            nbcl = esprit_Planes.Count - 1
-            ReDim esprit_Plane(nbcl)
-            For planeNumber = 0 To nbcl
-                bPlaneFouded = True
+            lastPlaneIndex = esprit_Planes.Count - 1
+            ReDim esprit_Plane(lastPlaneIndex)
+            For planeNumber = 0 To lastPlaneIndex
+                bPlaneFound = True
                 esprit_Plane(planeNumber) = esprit_Planes.Item(planeNumber + 1)
-                If Not IsEqual(esprit_Plane(planeNumber).Ux, Ux, defaultSystemToleranceValue) Then bPlaneFouded = False
-                If Not IsEqual(esprit_Plane(planeNumber).Uy, Uy, defaultSystemToleranceValue) Then bPlaneFouded = False
-                If Not IsEqual(esprit_Plane(planeNumber).Uz, Uz, defaultSystemToleranceValue) Then bPlaneFouded = False
-                If Not IsEqual(esprit_Plane(planeNumber).Vx, Vx, defaultSystemToleranceValue) Then bPlaneFouded = False
-                If Not IsEqual(esprit_Plane(planeNumber).Vy, Vy, defaultSystemToleranceValue) Then bPlaneFouded = False
-                If Not IsEqual(esprit_Plane(planeNumber).Vz, Vz, defaultSystemToleranceValue) Then bPlaneFouded = False
-                If IsWork AndAlso Not esprit_Plane(planeNumber).IsWork Then bPlaneFouded = False
-                If IsView AndAlso Not esprit_Plane(planeNumber).IsView Then bPlaneFouded = False
-                If bPlaneFouded Then
+                If Not IsEqual(esprit_Plane(planeNumber).Ux, Ux, defaultSystemToleranceValue) Then bPlaneFound = False
+                If Not IsEqual(esprit_Plane(planeNumber).Uy, Uy, defaultSystemToleranceValue) Then bPlaneFound = False
+                If Not IsEqual(esprit_Plane(planeNumber).Uz, Uz, defaultSystemToleranceValue) Then bPlaneFound = False
+                If Not IsEqual(esprit_Plane(planeNumber).Vx, Vx, defaultSystemToleranceValue) Then bPlaneFound = False
+                If Not IsEqual(esprit_Plane(planeNumber).Vy, Vy, defaultSystemToleranceValue) Then bPlaneFound = False
+                If Not IsEqual(esprit_Plane(planeNumber).Vz, Vz, defaultSystemToleranceValue) Then bPlaneFound = False
+                If IsWork AndAlso Not esprit_Plane(planeNumber).IsWork Then bPlaneFound = False
+                If IsView AndAlso Not esprit_Plane(planeNumber).IsView Then bPlaneFound = False
+                If bPlaneFound Then
                     Plane = esprit_Planes.Item(planeNumber + 1)
                     Exit For
                 End If
@@ -141,15 +141,15 @@ Public Module PlaneUtilities
                               ByRef Plane As Esprit.Plane)
         Dim esprit_Planes As Esprit.Planes
         Dim esprit_Plane() As Esprit.Plane
-        Dim nbcl As Integer
+        Dim lastPlaneIndex As Integer
         Dim planeNumber As Integer
 
         Try
             esprit_Planes = espDoc.Planes
 
-            nbcl = esprit_Planes.Count - 1
-            ReDim esprit_Plane(nbcl)
-            For planeNumber = 0 To nbcl
+            lastPlaneIndex = esprit_Planes.Count - 1
+            ReDim esprit_Plane(lastPlaneIndex)
+            For planeNumber = 0 To lastPlaneIndex
                 esprit_Plane(planeNumber) = esprit_Planes.Item(planeNumber + 1)
                 If esprit_Plane(planeNumber).Name = name Then
                     Plane = esprit_Planes.Item(planeNumber + 1)
@@ -184,14 +184,14 @@ Public Module PlaneUtilities
                            ByRef Planes() As Esprit.Plane)
 
         Dim esprit_Plane As Esprit.Plane
-        Dim nbcl As Integer = -1
+        Dim lastPlaneIndex As Integer = -1
         Dim planeNumber As Integer
 
         For planeNumber = 1 To espDoc.Planes.Count
             esprit_Plane = espDoc.Planes.Item(planeNumber)
             If esprit_Plane.IsWork Then
-                nbcl = nbcl + 1
-                ReDim Preserve Planes(nbcl)
+                lastPlaneIndex = lastPlaneIndex + 1
+                ReDim Preserve Planes(lastPlaneIndex)
                 Planes(Planes.Count - 1) = esprit_Plane
             End If
         Next

@@ -2,8 +2,7 @@ Imports MathUtil = MS.VB.Utils.MathUtilities.CommonMath
 Imports EspGeobase = EspritGeometryBase
 Imports EspFeature = EspritFeatures 'needed to distin gradient feature <--> feature of geometry
 Imports System.Math
-Imports EspconF = EspritFeatures
-Imports Esprot = EspritGeometryRoutines
+Imports EspGeoRoutines = EspritGeometryRoutines
 Imports EspritSolids
 
 Imports MS.VB.Utils.MathUtilities
@@ -70,7 +69,7 @@ Public Module GeometryUtilities
         Dim aGeo() As EspGeobase.ComGeoBase
         Dim aRefPoint() As EspGeobase.IComPoint
         Dim Untrimmed As EspFeature.ComFeatureElement = Nothing
-        Dim GUtil As New Esprot.GeoUtility
+        Dim geoUtility As New EspGeoRoutines.GeoUtility
         Dim i As Integer
         Dim k As Integer
 
@@ -102,7 +101,7 @@ Public Module GeometryUtilities
                 ' of the geometry to retain.
                 GetReferencePointForTrimming(aGeo(i), aPoint(i), aPoint(i + 1), aRefPoint(i))
 
-                aElement(i).ElementObject = GUtil.Keep(aGeo(i), aRefPoint(i), _
+                aElement(i).ElementObject = geoUtility.Keep(aGeo(i), aRefPoint(i), _
                                         aPoint(i), aPoint(i), _
                                         aPoint(i + 1), aPoint(i + 1))
 

@@ -1,4 +1,3 @@
-Imports Esp = Esprit
 Imports MS.VB.Utils.MathUtilities
 Imports MS.VB.Utils.MathUtilities.CommonMath
 Imports EspritProp = EspritProperties
@@ -14,11 +13,11 @@ Public Module FeaturePTopUtilities
     ''' <param name="espDoc">current ESPRIT document</param>
     ''' <param name="point">point to be added to the FeaturePtops collection</param>
     ''' <remarks></remarks>
-    Public Sub Add(ByRef espDoc As Esp.Document, ByRef point As Esp.Point)
+    Public Sub Add(ByRef espDoc As Esprit.Document, ByRef point As Esprit.Point)
 
         ' The created FeaturePtop is not passed back, so a caller that needs it must find it in
         ' espDoc.FeaturePtops.
-        Dim espFeaturePtop As Esp.FeaturePtop
+        Dim espFeaturePtop As Esprit.FeaturePtop
         espFeaturePtop = espDoc.FeaturePtops.Add(point)
 
     End Sub
@@ -28,10 +27,10 @@ Public Module FeaturePTopUtilities
     ''' <param name="espDoc">current ESPRIT document</param>
     ''' <param name="ComPoint">point to be added to the FeaturePtops collection</param>
     ''' <remarks></remarks>
-    Public Sub Add(ByVal espDoc As Esp.Document, ByVal ComPoint As EspritGeometry.ComPoint)
+    Public Sub Add(ByVal espDoc As Esprit.Document, ByVal ComPoint As EspritGeometry.ComPoint)
 
-        Dim espFeaturePtop As Esp.FeaturePtop
-        Dim espPoint As Esp.Point
+        Dim espFeaturePtop As Esprit.FeaturePtop
+        Dim espPoint As Esprit.Point
 
         ' FeaturePtops.Add takes a document Point, so the ComPoint coordinates are turned into one
         ' first.
@@ -44,7 +43,7 @@ Public Module FeaturePTopUtilities
     ''' <param name="espApp"></param>
     ''' <param name="PTop"></param>
     ''' <remarks></remarks>
-    Public Sub SetDefaultColor(ByRef espApp As Esp.Application, ByRef PTop As Esp.FeaturePtop)
+    Public Sub SetDefaultColor(ByRef espApp As Esprit.Application, ByRef PTop As Esprit.FeaturePtop)
 
         Try
             ' Uses the color configured for FeaturePtops, so a ptop made here matches one drawn
@@ -61,12 +60,12 @@ Public Module FeaturePTopUtilities
     ''' <param name="PTop">slected ptop</param>
     ''' <returns>true if Ptop is flat otherwise false</returns>
     ''' <remarks></remarks>
-    Public Function IsPlane(ByRef PTop As Esp.FeaturePtop) As Boolean
+    Public Function IsPlane(ByRef PTop As Esprit.FeaturePtop) As Boolean
 
         Dim i As Integer
         IsPlane = False
 
-        Dim TempPoint As Esp.Point
+        Dim TempPoint As Esprit.Point
 
         ' Temp variables
         Dim PointToCenter(2) As Double
@@ -74,7 +73,7 @@ Public Module FeaturePTopUtilities
         Dim Value As Double
         Dim FirstValue As Double
         Dim IsFlat As Boolean
-        Dim Plane As Esp.Plane
+        Dim Plane As Esprit.Plane
 
         Value = 0.0
         FirstValue = 0.0
@@ -126,10 +125,10 @@ Public Module FeaturePTopUtilities
     ''' <param name="PTop"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function IsWrap(ByRef PTop As Esp.FeaturePtop) As Boolean
+    Public Function IsWrap(ByRef PTop As Esprit.FeaturePtop) As Boolean
 
         Dim i As Integer
-        Dim Point As Esp.Point
+        Dim Point As Esprit.Point
         Dim VectorLength As Double
         Dim Vector(2) As Double
         Dim FirstVectorLength As Double
@@ -179,14 +178,14 @@ Public Module FeaturePTopUtilities
     ''' <param name="Z">translate value in z direction</param>
     ''' <param name="CopiedPTop">The copied Ptop</param>
     ''' <remarks></remarks>
-    Public Sub Copy(ByRef espDoc As Esp.Document, ByVal orgPTop As Esp.FeaturePtop, _
+    Public Sub Copy(ByRef espDoc As Esprit.Document, ByVal orgPTop As Esprit.FeaturePtop, _
                          ByVal X As Double, ByVal Y As Double, ByVal Z As Double, _
-                         ByRef CopiedPTop As Esp.FeaturePtop)
+                         ByRef CopiedPTop As Esprit.FeaturePtop)
         Dim i As Integer
         Dim Result As String
-        Dim selSet As Esp.SelectionSet
-        Dim selSets As Esp.SelectionSets
-        Dim espPtop As Esp.FeaturePtop
+        Dim selSet As Esprit.SelectionSet
+        Dim selSets As Esprit.SelectionSets
+        Dim espPtop As Esprit.FeaturePtop
 
         Try
             '***************************************************************
@@ -229,7 +228,7 @@ Public Module FeaturePTopUtilities
 
         End Try
     End Sub
-    Public Function GetIndexByPoint(ByRef Ptop As Esp.FeaturePtop, ByRef point As Esp.Point) As Integer
+    Public Function GetIndexByPoint(ByRef Ptop As Esprit.FeaturePtop, ByRef point As Esprit.Point) As Integer
 
         '============================================================================================
         '   Get fixed Point by Point (coordination) 
@@ -238,7 +237,7 @@ Public Module FeaturePTopUtilities
         '   ByVal Point         => the point to find in the Ptop collection
         '   Return value        => index of the point in Ptop collection
         '============================================================================================
-        Dim TempPoint As Esp.Point
+        Dim TempPoint As Esprit.Point
         Dim i As Integer
         ' Returns the 1-based index of the first point whose coordinates all match within
         ' tolerance, or -1 when none match.
@@ -257,9 +256,9 @@ Public Module FeaturePTopUtilities
 
         Return Index
     End Function
-    Public Function FindCustomProperty(Ptop As Esp.FeaturePtop, Name As String, Optional Folder As String = Nothing) As Boolean
+    Public Function FindCustomProperty(Ptop As Esprit.FeaturePtop, Name As String, Optional Folder As String = Nothing) As Boolean
         Dim props As EspritProp.CustomProperties = Ptop.CustomProperties
-        Dim foldeprops As EspritProp.CustomProperties = Nothing
+        Dim folderProps As EspritProp.CustomProperties = Nothing
         Dim CustomProperty As EspritProp.CustomProperty = Nothing
 
         ' A blank or whitespace folder means the property is looked up at the top level.
@@ -273,8 +272,8 @@ Public Module FeaturePTopUtilities
             End Try
         Else
             Try
-                foldeprops = props(Folder)
-                CustomProperty = foldeprops(Name)
+                folderProps = props(Folder)
+                CustomProperty = folderProps(Name)
             Catch ex As Exception
 
             End Try
@@ -282,9 +281,9 @@ Public Module FeaturePTopUtilities
 
         Return Not (CustomProperty Is Nothing)
     End Function
-    Public Function GetCustomProperty(Ptop As Esp.FeaturePtop, Name As String, Optional Folder As String = Nothing) As String
+    Public Function GetCustomProperty(Ptop As Esprit.FeaturePtop, Name As String, Optional Folder As String = Nothing) As String
         Dim props As EspritProp.CustomProperties = Ptop.CustomProperties
-        Dim foldeprops As EspritProp.CustomProperties = Nothing
+        Dim folderProps As EspritProp.CustomProperties = Nothing
         Dim CustomProperty As EspritProp.CustomProperty = Nothing
 
         If String.IsNullOrWhiteSpace(Folder) Then
@@ -295,8 +294,8 @@ Public Module FeaturePTopUtilities
             End Try
         Else
             Try
-                foldeprops = props(Folder)
-                CustomProperty = foldeprops(Name)
+                folderProps = props(Folder)
+                CustomProperty = folderProps(Name)
             Catch ex As Exception
 
             End Try
@@ -305,23 +304,23 @@ Public Module FeaturePTopUtilities
         ' A missing property and a property with an empty value both return String.Empty.
         Return If(CustomProperty Is Nothing, String.Empty, CStr(CustomProperty.Value))
     End Function
-    Public Sub SetCustomProperty(Ptop As Esp.FeaturePtop, Name As String, Value As String, Optional Folder As String = Nothing)
+    Public Sub SetCustomProperty(Ptop As Esprit.FeaturePtop, Name As String, Value As String, Optional Folder As String = Nothing)
         Dim props As EspritProp.CustomProperties = Ptop.CustomProperties
-        Dim foldeprops As EspritProp.CustomProperties = Nothing
+        Dim folderProps As EspritProp.CustomProperties = Nothing
         Dim CustomProperty As EspritProp.CustomProperty = Nothing
 
         If Not String.IsNullOrWhiteSpace(Folder) Then
             Try
                 ' A missing folder is caught here and created below, so the property always ends
                 ' up inside the named folder.
-                foldeprops = props(Folder)
+                folderProps = props(Folder)
             Catch ex As Exception
 
             End Try
-            If foldeprops Is Nothing Then
-                foldeprops = props.Add(Folder, Folder, EspritConst.espPropertyType.espFolder)
+            If folderProps Is Nothing Then
+                folderProps = props.Add(Folder, Folder, EspritConst.espPropertyType.espFolder)
             End If
-            props = foldeprops
+            props = folderProps
         End If
 
         Try
