@@ -345,7 +345,7 @@ Public MustInherit Class ITool
         End Try
     End Sub
     Protected Overridable Sub _ReadTemplate(ByRef FolderPath As String)
-        Dim XMLFat As New XmlDocument
+        Dim XMLDoc As New XmlDocument
         Dim TemplateXMLFilePath As String
         Dim TemplateNode As XmlNode = Nothing
 
@@ -354,8 +354,8 @@ Public MustInherit Class ITool
                 Exit Sub
             End If
             TemplateXMLFilePath = _GetTemplateXMLFilePath(FolderPath)
-            XMLFat.Load(TemplateXMLFilePath)
-            XMLReadUtilities.GetSingleNode(XMLFat, "/Tool", TemplateNode, True)
+            XMLDoc.Load(TemplateXMLFilePath)
+            XMLReadUtilities.GetSingleNode(XMLDoc, "/Tool", TemplateNode, True)
             XMLReadUtilities.GetAttribute(TemplateNode, "ToolAttachPositionName", _ToolAttachPositionName, True)
             XMLReadUtilities.GetAttribute(TemplateNode, "UseDefaultHolder", _UseDefaultHolder, True)
 
@@ -583,14 +583,14 @@ Public MustInherit Class ITool
     ''' </summary>
     Protected Function _TransformToolBaseToStationBase(ByRef xyz As XYZ) As XYZ
         Try
-            Dim ToolAttatchPosition As New XYZ(0, 0, 0)
+            Dim ToolAttachPosition As New XYZ(0, 0, 0)
             Dim ResultXYZ As XYZ = Nothing
             Dim Station As IStation = _Machine.GetStation(_ToolID)
             If String.IsNullOrWhiteSpace(_ToolAttachPositionName) = False AndAlso Station.ToolAttachPositions.ContainsKey(_ToolAttachPositionName) Then
-                Station.ToolAttachPositions(_ToolAttachPositionName).CopyTo(ToolAttatchPosition)
+                Station.ToolAttachPositions(_ToolAttachPositionName).CopyTo(ToolAttachPosition)
             End If
 
-            Dim TransformMatrix As Matrix4x4 = Matrix4x4.CreateTransformMatrixToWorldCoord(New XYZ(1, 0, 0), New XYZ(0, 1, 0), ToolAttatchPosition)
+            Dim TransformMatrix As Matrix4x4 = Matrix4x4.CreateTransformMatrixToWorldCoord(New XYZ(1, 0, 0), New XYZ(0, 1, 0), ToolAttachPosition)
 
             ResultXYZ = Matrix4x4.Multiply(TransformMatrix, xyz)
 

@@ -29,10 +29,10 @@ Public Class IMillHead
     Public Shared Function Create(ByRef Document As ESPRIT.Document, ByRef Machine As IMachine, ByVal HeadID As Integer) As IMillHead
         Dim millHead As IMillHead = Nothing
         Try
-            Dim espitMillSetup As ESPRIT.MillMachineSetup = Document.MillMachineSetup()
+            Dim espritMillSetup As ESPRIT.MillMachineSetup = Document.MillMachineSetup()
 
             ' The choice depends only on the setup, so every head ID gets the same variant.
-            If IsHorizontalToolSpindle(espitMillSetup) Then
+            If IsHorizontalToolSpindle(espritMillSetup) Then
                 millHead = New MillHorizontalToolSpindle(Document, Machine, HeadID)
             Else
                 millHead = New MillToolSpindle(Document, Machine, HeadID)
@@ -66,9 +66,9 @@ Public Class IMillHead
 
     Protected Overrides Sub _ReadParameters(ByRef Document As ESPRIT.Document)
         Try
-            Dim espitMillSetup As ESPRIT.MillMachineSetup = Document.MillMachineSetup()
+            Dim espritMillSetup As ESPRIT.MillMachineSetup = Document.MillMachineSetup()
 
-            _Name = espitMillSetup.Name
+            _Name = espritMillSetup.Name
 
         Catch ex As System.Exception
             Throw
@@ -76,9 +76,9 @@ Public Class IMillHead
     End Sub
     Protected Overrides Sub _ReadStations(ByRef Document As ESPRIT.Document, ByRef Machine As IMachine)
         Try
-            Dim espitMillSetup As ESPRIT.MillMachineSetup = Document.MillMachineSetup()
+            Dim espritMillSetup As ESPRIT.MillMachineSetup = Document.MillMachineSetup()
             ' Stations are counted from CustomTurretStations and are stored under 1-based IDs.
-            For stationID As Integer = 1 To espitMillSetup.CustomTurretStations.Count
+            For stationID As Integer = 1 To espritMillSetup.CustomTurretStations.Count
                 _Stations.Add(stationID, IStation.Create(Document, Machine, Me, stationID))
             Next
 

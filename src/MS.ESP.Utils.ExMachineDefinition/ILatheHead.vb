@@ -33,9 +33,9 @@ Public Class ILatheHead
     ''' </summary>
     Public Shared Function Create(ByRef Document As ESPRIT.Document, ByRef Machine As IMachine, ByVal HeadID As Integer) As ILatheHead
         Try
-            Dim espitLatheSetup As ESPRIT.LatheMachineSetup = Document.LatheMachineSetup()
+            Dim espritLatheSetup As ESPRIT.LatheMachineSetup = Document.LatheMachineSetup()
 
-            Dim espritLatheTurret As ESPRIT.Turret = espitLatheSetup.Turrets(HeadID)
+            Dim espritLatheTurret As ESPRIT.Turret = espritLatheSetup.Turrets(HeadID)
 
             If IsToolSpindle(espritLatheTurret) Then
                 If IsBAxisToolSpindle(espritLatheTurret) Then
@@ -102,9 +102,9 @@ Public Class ILatheHead
 
     Protected Overrides Sub _ReadParameters(ByRef Document As ESPRIT.Document)
         Try
-            Dim espitLatheSetup As ESPRIT.LatheMachineSetup = Document.LatheMachineSetup()
+            Dim espritLatheSetup As ESPRIT.LatheMachineSetup = Document.LatheMachineSetup()
 
-            Dim espritLatheTurret As ESPRIT.Turret = espitLatheSetup.Turrets(_HeadID)
+            Dim espritLatheTurret As ESPRIT.Turret = espritLatheSetup.Turrets(_HeadID)
 
             _Name = espritLatheTurret.Name
         Catch ex As System.Exception
@@ -117,9 +117,9 @@ Public Class ILatheHead
     ''' </summary>
     Protected Overrides Sub _ReadStations(ByRef Document As ESPRIT.Document, ByRef Machine As IMachine)
         Try
-            Dim espitLatheSetup As ESPRIT.LatheMachineSetup = Document.LatheMachineSetup()
+            Dim espritLatheSetup As ESPRIT.LatheMachineSetup = Document.LatheMachineSetup()
 
-            Dim espritLatheTurret As ESPRIT.Turret = espitLatheSetup.Turrets(_HeadID)
+            Dim espritLatheTurret As ESPRIT.Turret = espritLatheSetup.Turrets(_HeadID)
             For stationID As Integer = 1 To espritLatheTurret.Stations.Count
                 _Stations.Add(stationID, IStation.Create(Document, Machine, Me, stationID))
             Next

@@ -48,7 +48,7 @@ Public MustInherit Class IToolComponent
   '========================================================================================
   Public Shared Function Create(ByRef Machine As IMachine, ByRef Tool As ITool, FolderPath As String) As IToolComponent
     Dim xDoc As New System.Xml.XmlDocument
-    Dim Im As System.Xml.XmlNode = Nothing
+    Dim TC As System.Xml.XmlNode = Nothing
     Dim TypeStr As String = Nothing
     Dim ToolComponent As IToolComponent = Nothing
     Try
@@ -56,9 +56,9 @@ Public MustInherit Class IToolComponent
       If System.IO.File.Exists(XMLFileName) = False Then Exit Try
       xDoc.Load(XMLFileName)
 
-      GetSingleNode(xDoc, "/ToolComponent", Im, True)
-      If Im Is Nothing Then Exit Try
-      GetAttribute(Im, "Type", TypeStr, True)
+      GetSingleNode(xDoc, "/ToolComponent", TC, True)
+      If TC Is Nothing Then Exit Try
+      GetAttribute(TC, "Type", TypeStr, True)
 
       ' The match is exact and case-sensitive. It must use the same strings that _GetType(Types)
       ' writes, so a saved "Unknown" never loads.
@@ -201,14 +201,14 @@ Public MustInherit Class IToolComponent
   Protected Function _IsValidTemplate(FolderPath As String) As Boolean
     Dim IsValidTemplate As Boolean = False
     Dim xDoc As New System.Xml.XmlDocument
-    Dim Im As System.Xml.XmlNode = Nothing
+    Dim TC As System.Xml.XmlNode = Nothing
     Try
       Dim XMLFilePath As String = _GetTemplateXMLFilePath(FolderPath)
       If System.IO.File.Exists(XMLFilePath) = False Then Exit Try
       xDoc.Load(XMLFilePath)
 
-      GetSingleNode(xDoc, "/ToolComponent", Im, True)
-      If Im Is Nothing Then Exit Try
+      GetSingleNode(xDoc, "/ToolComponent", TC, True)
+      If TC Is Nothing Then Exit Try
 
       IsValidTemplate = True
     Catch ex As Exception

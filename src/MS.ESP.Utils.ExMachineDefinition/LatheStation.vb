@@ -90,8 +90,8 @@ Public Class LatheStation
 
             ' Insert back
             If _Model Is Nothing Then Return
-            Dim customMachineSolid2 As Esprit.CustomMachineSolid = customTurret.CustomMachineSolids.Add()
-            With customMachineSolid2
+            Dim newMachineSolid As Esprit.CustomMachineSolid = customTurret.CustomMachineSolids.Add()
+            With newMachineSolid
                 .Color = CUInt(System.Drawing.ColorTranslator.ToOle(_Model.Color))
                 .DefaultAxis = True
                 .EmbedFile = True
