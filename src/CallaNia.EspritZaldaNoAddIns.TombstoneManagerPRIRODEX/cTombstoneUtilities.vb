@@ -51,10 +51,10 @@ Public Class cTombstoneUtilities
         If MostRecentlyAddedWorkCoordinates IsNot Nothing Then
             Dim mWorkCoordinates As Esprit.WorkCoordinates = Connect.AddInApp.espApplication.Document.WorkCoordinates
 
-            Dim eWorkCoordinates As Esprit.WorkCoordinate
-            For Each eWorkCoordinates In MostRecentlyAddedWorkCoordinates
+            Dim eWorkCoordinate As Esprit.WorkCoordinate
+            For Each eWorkCoordinate In MostRecentlyAddedWorkCoordinates
                 Try
-                    mWorkCoordinates.Remove(eWorkCoordinates.Name)
+                    mWorkCoordinates.Remove(eWorkCoordinate.Name)
                 Catch ex As Exception
                     'work coordinate may have been deleted by user
                 End Try

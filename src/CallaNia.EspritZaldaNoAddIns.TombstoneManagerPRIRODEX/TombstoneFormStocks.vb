@@ -5,7 +5,7 @@ Partial Public Class TombstoneForm
     ''' simulation shows the fixtures at the tombstone's sides and parts.
     ''' </summary>
     Private Sub CreateTombstoneSimulationStocks()
-        Dim simulation As Esprit.Simulation = CType(CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document, Esprit.IDualDocument).Simulation
+        Dim simulation As Esprit.Simulation = Connect.AddInApp.espApplication.Document.Simulation
         ' The copies are added behind the solids read here, so they are not copied again.
         Dim solidCount As Integer = simulation.Count
         For index = 1 To solidCount

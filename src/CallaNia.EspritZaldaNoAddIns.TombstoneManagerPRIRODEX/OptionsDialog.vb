@@ -1,7 +1,7 @@
 Partial Public Class OptionsDialog
 
     Private OptionsPropertyGrid As System.Windows.Forms.PropertyGrid
-    Private appset As SidePropertyGrid
+    Private sideSettings As SidePropertyGrid
     Private NumSides As Integer
 
     Private TSSides(0) As System.Windows.Forms.PropertyGrid
@@ -32,8 +32,8 @@ Partial Public Class OptionsDialog
         For cnt = 1 To NumSides
             TSSides(cnt - 1) = New PropertyGrid
             TSSides(cnt - 1).Size = New System.Drawing.Size(300, 300)
-            appset = New SidePropertyGrid(CInt(cnt))
-            TSSides(cnt - 1).SelectedObject = appset
+            sideSettings = New SidePropertyGrid(cnt)
+            TSSides(cnt - 1).SelectedObject = sideSettings
             TSSides(cnt - 1).Location = New Point(25 + 350 * (cnt - 1), 100)
             TSSides(cnt - 1).CollapseAllGridItems()
             Me.Controls.Add(TSSides(cnt - 1))

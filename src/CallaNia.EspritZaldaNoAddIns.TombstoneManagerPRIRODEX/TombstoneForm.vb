@@ -19,13 +19,13 @@ Public Class TombstoneForm
     ''' <summary>
     ''' The last tree is kept in the ESPRIT temp folder and reloaded when the form opens.
     ''' </summary>
-    Private tmpTombFile As String = Path.Combine(CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).TempDir, "tmpTomb.xml")
+    Private tmpTombFile As String = Path.Combine(Connect.AddInApp.espApplication.TempDir, "tmpTomb.xml")
     ''' <summary>
     ''' Fixture check states kept between sessions and matched back by name in PopulateFixtureTree.
     ''' </summary>
-    Private tmpTombFixtureFile As String = Path.Combine(CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).TempDir, "tmpTombFixture.xml")
+    Private tmpTombFixtureFile As String = Path.Combine(Connect.AddInApp.espApplication.TempDir, "tmpTombFixture.xml")
     ''' <summary>
-    ''' Filled by RemoveUnusedWorkCoordinates before each creation run.
+    ''' Filled by CollectUnusedWorkCoordinates before each creation run.
     ''' </summary>
     Private UnusedWC As List(Of String)
 
@@ -54,7 +54,7 @@ Public Class TombstoneForm
     End Sub
 
     '/// <exclude />
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub TombstoneForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If DesignMode Then
             Return
         End If
@@ -258,18 +258,18 @@ Public Class TombstoneForm
     ''' </summary>
     Private Sub CreateParts_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CreateParts.Click
         Try
-            CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Processing = True
+            Connect.AddInApp.espApplication.Processing = True
             CreateTombstoneParts()
         Catch ex As System.Exception
             MessageBox.Show(Me, ex.Message)
         Finally
-            CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Processing = False
+            Connect.AddInApp.espApplication.Processing = False
         End Try
     End Sub
 
 
     Private Sub CreateTombstoneParts()
-        Dim CurrentDoc As Esprit.Document = CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document
+        Dim CurrentDoc As Esprit.Document = Connect.AddInApp.espApplication.Document
         If CurrentDoc Is Nothing Then
             Return
         End If
@@ -286,15 +286,15 @@ Public Class TombstoneForm
 
         ' Save the current active layer
         Dim CurrentLayer As Esprit.Layer
-        CurrentLayer = CType(CurrentDoc, Esprit.IDualDocument).ActiveLayer
+        CurrentLayer = CurrentDoc.ActiveLayer
 
-        Dim CurrentNumberOfParts As Integer
-        Dim PrevNumberOfSides As Integer = 0
+        Dim ExtendedWCNumber As Integer
+        Dim ParkedWCNumber As Integer = 0
         Dim PrevWCNumber As Integer = 54
         Dim iSide As Integer
         Dim iPart As Integer
 
-        CurrentNumberOfParts = 0
+        ExtendedWCNumber = 0
         Dim AdditionalWCValueFromDialogBox As Integer
         Dim StandardWCValueFromDialogBox As Integer
 
@@ -306,8 +306,8 @@ Public Class TombstoneForm
         Try
             Dim NewLayer As Esprit.Layer
             ' If the layer cannot be added, the copies go to whatever layer is active.
-            NewLayer = CType(CType(CurrentDoc, Esprit.IDualDocument).Layers, Esprit.ILayers).Add(My.Resources.CopiedOperationsLayerName)
-            CType(CurrentDoc, Esprit.IDualDocument).ActiveLayer = NewLayer
+            NewLayer = CurrentDoc.Layers.Add(My.Resources.CopiedOperationsLayerName)
+            CurrentDoc.ActiveLayer = NewLayer
             cTombstoneUtilities.MostRecentlyAddedLayers.Add(NewLayer)
         Catch ex As System.Exception
         End Try
@@ -316,11 +316,11 @@ Public Class TombstoneForm
         Dim SideAngle As Double = CDbl(anglebetweensides.Text)
 
         ' Collect the work coordinates that no operation uses
-        RemoveUnusedWorkCoordinates()
+        CollectUnusedWorkCoordinates()
 
-        Dim WorkCoords As Esprit.WorkCoordinates = CType(CurrentDoc, Esprit.IDualDocument).WorkCoordinates
+        Dim WorkCoords As Esprit.WorkCoordinates = CurrentDoc.WorkCoordinates
         If WorkCoords.Count = 0 Then
-            CType(CurrentDoc, Esprit.IDualDocument).ActiveLayer = CurrentLayer
+            CurrentDoc.ActiveLayer = CurrentLayer
             Return
         End If
 
@@ -415,14 +415,14 @@ Public Class TombstoneForm
 
                         ' Auto numbering climbs from G55 to G59 and then switches to extended
                         ' numbers. PrevWCNumber starts at 54. Once it reaches 59, its value is
-                        ' parked in PrevNumberOfSides, CurrentNumberOfParts goes up by one and
+                        ' parked in ParkedWCNumber, ExtendedWCNumber goes up by one and
                         ' PrevWCNumber becomes 0. That 0 makes CreateWorkCoordinate write standard
-                        ' 0 with additional CurrentNumberOfParts. Worked example: 54 gives G55,
+                        ' 0 with additional ExtendedWCNumber. Worked example: 54 gives G55,
                         ' and so on up to 58, which gives G59; then 59 gives P1, 60 gives P2, 61
                         ' gives P3.
                         If PrevWCNumber - 54 > 4 Then
-                            PrevNumberOfSides = PrevWCNumber
-                            CurrentNumberOfParts = CurrentNumberOfParts + 1
+                            ParkedWCNumber = PrevWCNumber
+                            ExtendedWCNumber = ExtendedWCNumber + 1
                             PrevWCNumber = 0
                         End If
 
@@ -433,19 +433,19 @@ Public Class TombstoneForm
                         ' When this test fails, creation stops and the original layer is active
                         ' again.
                         If AllTrueWC Or AllFalseWC Then
-                            NewWorkCoordinate = CreateWorkCoordinate(PrevWCNumber, CurrentNumberOfParts, CurrentWorkPlane, CurrentWorkCoordinate, WCIndex, iSide, iPart, CumulativeAngle, xt, yt, zt, SideIndex, StandardWCValueFromDialogBox, AdditionalWCValueFromDialogBox)
+                            NewWorkCoordinate = CreateWorkCoordinate(PrevWCNumber, ExtendedWCNumber, CurrentWorkPlane, CurrentWorkCoordinate, WCIndex, iSide, iPart, CumulativeAngle, xt, yt, zt, SideIndex, StandardWCValueFromDialogBox, AdditionalWCValueFromDialogBox)
                         Else
                             MessageBox.Show(Me, "ERROR : WORK COORDINATES NOT SET CORRECTLY!!! PLEASE FOLLOW THE HELP.")
                             ResetSettings()
                             Close()
-                            CType(CurrentDoc, Esprit.IDualDocument).ActiveLayer = CurrentLayer
+                            CurrentDoc.ActiveLayer = CurrentLayer
                             Return
                         End If
                         'copy operations
                         If PrevWCNumber = 0 Then
                             ' Puts back the value parked above, so the next part again passes the
                             ' greater-than-58 test and takes the next extended number.
-                            PrevWCNumber = PrevNumberOfSides
+                            PrevWCNumber = ParkedWCNumber
                         End If
 
                         ' check whether current part has any user defined workcoordinate number.
@@ -477,45 +477,44 @@ Public Class TombstoneForm
         ' Create the simulation stocks
         CreateTombstoneSimulationStocks()
         ' Reset the current layer back to its original layer
-        CType(CurrentDoc, Esprit.IDualDocument).ActiveLayer = CurrentLayer
+        CurrentDoc.ActiveLayer = CurrentLayer
 
     End Sub
 
 
     ' Collects all unused work coordinates
-    Private Sub RemoveUnusedWorkCoordinates()
+    Private Sub CollectUnusedWorkCoordinates()
 
         ' Initialize list of unused work coordinates
         UnusedWC = New List(Of String)
 
         ' Get current document
-        Dim Doc As Esprit.Document = CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document
-        ' Despite the name, nothing is deleted. This only lists the keys of work coordinates no
-        ' operation refers to. Matching is by Name, but the Key is stored, because
-        ' CreateTombstoneParts tests Key.
-        Dim AppUsed As Boolean
+        Dim Doc As Esprit.Document = Connect.AddInApp.espApplication.Document
+        ' Lists the keys of work coordinates no operation refers to. Matching is by Name, but the
+        ' Key is stored, because CreateTombstoneParts tests Key.
+        Dim IsUsed As Boolean
 
         ' Loop over all work coordinates
         Dim WorkCoords As Esprit.WorkCoordinates = Doc.WorkCoordinates
-        AppUsed = False
+        IsUsed = False
         ' The loop only reads, so the order of visits does not matter.
         For index = WorkCoords.Count To 1 Step -1
 
-            AppUsed = False
+            IsUsed = False
 
             ' Loop over all operations
             For OpIndex = 1 To Doc.Operations.Count
 
                 ' If the work coordinate is used
                 If Doc.Operations(OpIndex).WorkCoordinate.Name = WorkCoords(index).Name Then
-                    AppUsed = True
+                    IsUsed = True
 
                 End If
 
             Next
 
             ' If the work coordinate is unused
-            If AppUsed = False Then
+            If IsUsed = False Then
 
                 ' Add unused work coordinate to the list
                 UnusedWC.Add(WorkCoords.Item(index).Key)
@@ -560,7 +559,7 @@ Public Class TombstoneForm
     ''' rotated.
     ''' </summary>
     Private Function CreateWorkPlane(ByVal WCIndex As Integer, ByVal SideIndex As Integer, ByVal PartIndex As Integer, ByVal CurrentAngle As Double, ByVal Xshiftvalue As Double, ByVal Yshiftvalue As Double, ByVal Zshiftvalue As Double, ByVal CurrentWorkCoordinate As Esprit.WorkCoordinate) As Esprit.Plane
-        Dim CurrentDoc As Esprit.Document = CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document
+        Dim CurrentDoc As Esprit.Document = Connect.AddInApp.espApplication.Document
         Dim Planename As String = String.Empty
         Planename = My.Resources.PlaneName
         ' WCIndex is already 1-based, so the first work coordinate shows as WC#1. Side and part
@@ -569,7 +568,7 @@ Public Class TombstoneForm
         Dim CurrentAngleCos As Double
         Dim CurrentAngleSin As Double
         Dim NewPlane As Esprit.Plane
-        NewPlane = CType(CType(CurrentDoc, Esprit.IDualDocument).Planes, Esprit.IPlanes).Add(Planename)
+        NewPlane = CurrentDoc.Planes.Add(Planename)
         cTombstoneUtilities.MostRecentlyAddedPlanes.Add(NewPlane)
 
 
@@ -627,13 +626,13 @@ Public Class TombstoneForm
         If SideIndex = 0 Then
             PartNumber = PartNumber + 1
         End If
-        Dim doc As Esprit.Document = CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document
+        Dim doc As Esprit.Document = Connect.AddInApp.espApplication.Document
 
         ' Save the active plane
-        Dim saveactiveplane As Esprit.Plane = CType(doc, Esprit.IDualDocument).ActivePlane
+        Dim saveactiveplane As Esprit.Plane = doc.ActivePlane
 
         ' Make the newly created plane the active plane
-        CType(doc, Esprit.IDualDocument).ActivePlane = WP
+        doc.ActivePlane = WP
         ' WorkCoordinates.Add is called while WP is the active plane. The previous plane is
         ' restored only after naming, further down.
         WP.Activate()
@@ -645,7 +644,7 @@ Public Class TombstoneForm
         NewWCName = SafeFormat(NewWCName, "WC#{0}; copied Side#{1}; part#{2}", WCIndex, SideIndex + 1, PartIndex + 1)
 
         Dim NewWorkCoordinate As Esprit.WorkCoordinate
-        NewWorkCoordinate = CType(doc, Esprit.IDualDocument).WorkCoordinates.Add(NewWCName)
+        NewWorkCoordinate = doc.WorkCoordinates.Add(NewWCName)
 
 
         With NewWorkCoordinate
@@ -765,7 +764,7 @@ Public Class TombstoneForm
         cTombstoneUtilities.MostRecentlyAddedWorkCoordinates.Add(NewWorkCoordinate)
 
         ' Restore the previously active plane
-        CType(doc, Esprit.IDualDocument).ActivePlane = saveactiveplane
+        doc.ActivePlane = saveactiveplane
         saveactiveplane.Activate()
 
 
@@ -781,7 +780,7 @@ Public Class TombstoneForm
     Private Sub CopyOperationToWorkCoordinate(ByVal CurrentWorkCoordinate As Esprit.WorkCoordinate, ByVal DestinationWorkCoordinate As Esprit.WorkCoordinate)
         ' Just return if there are no operations
 
-        If CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document.Operations.Count = 0 Then
+        If Connect.AddInApp.espApplication.Document.Operations.Count = 0 Then
             Return
         End If
 
@@ -795,7 +794,7 @@ Public Class TombstoneForm
         Dim currChoice As Esprit.Operation
         Dim opGraphics As Esprit.GraphicObject
 
-        For Each opGraphics In CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document.GraphicsCollection
+        For Each opGraphics In Connect.AddInApp.espApplication.Document.GraphicsCollection
 
             If opGraphics.GraphicObjectType = EspritConstants.espGraphicObjectType.espOperation Then
                 currChoice = CType(opGraphics, Esprit.Operation)
@@ -922,7 +921,7 @@ Public Class TombstoneForm
         Dim ParameterData As String
         'set angle to zero
         Dim AngleCumulative As Double = 0.0
-        Dim PartsPerSide As Integer
+        Dim SideCount As Integer
         Dim BetweenSidesAngle As Double
 
 
@@ -931,14 +930,14 @@ Public Class TombstoneForm
         ResetTombstone.Enabled = True
 
         'set values according to text boxes in main screen
-        PartsPerSide = CType(Numberofsides.Text, Integer)
+        SideCount = CType(Numberofsides.Text, Integer)
         ' IsNumeric accepts decimals, and the Integer conversion rounds to even. Worked example:
         ' "2.5" sides gives 2 and "3.5" gives 4.
         BetweenSidesAngle = CType(anglebetweensides.Text, Double)
         TombstoneTreeView.Nodes.Clear()
 
         'Labels for each side
-        For SideIndex = 1 To PartsPerSide
+        For SideIndex = 1 To SideCount
 
 
             ' LoadTreeFromXML reads the angle back from this label, so the text must keep ending
@@ -973,14 +972,13 @@ Public Class TombstoneForm
         Dim Number As Integer
         Number = CType(NumberOfParts.Text, Integer)
         Dim SideNode As TreeNode = TombstoneTreeView.SelectedNode
-        Dim SideNodeLocal As TreeNode = SideNode
         SideNode.Nodes.Clear()
         ' The side's Tag holds the full count as an Integer here and as a String from
         ' AddSideNodes. Readers convert either form.
         TombstoneTreeView.SelectedNode.Tag = CType(NumberOfParts.Text, Integer)
 
         'First side holds one part less
-        If SideNodeLocal.Index = 0 Then
+        If SideNode.Index = 0 Then
             ' Worked example: 4 parts gives side 1 three part nodes while its Tag stays 4. A count
             ' of 1 gives side 1 no parts.
             Number = CType(NumberOfParts.Text, Integer) - 1
@@ -1026,10 +1024,10 @@ Public Class TombstoneForm
         Dim HighestNumberUsed As Integer = 0
         Dim LocalSelectionSet As Esprit.SelectionSet
         Dim TempSelectionSet As Esprit.SelectionSet
-        Dim DocName As Esprit.Document = CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document
+        Dim Doc As Esprit.Document = Connect.AddInApp.espApplication.Document
 
         ' Loop over all selection sets that already exist
-        For Each TempSelectionSet In CType(DocName, Esprit.IDualDocument).SelectionSets
+        For Each TempSelectionSet In Doc.SelectionSets
 
 
             ' A set named exactly BaseName is skipped. A name that starts with BaseName but ends
@@ -1061,7 +1059,7 @@ Public Class TombstoneForm
         BaseName = BaseName & Trim(Str(HighestNumberUsed + 1))
 
         ' Add the selection set
-        LocalSelectionSet = CType(DocName, Esprit.IDualDocument).SelectionSets.Add(BaseName)
+        LocalSelectionSet = Doc.SelectionSets.Add(BaseName)
         AddUniqueSelectionSet = LocalSelectionSet
     End Function
 
@@ -1133,7 +1131,7 @@ Public Class TombstoneForm
                 For index = 0 To TombstoneTreeView.Nodes.Count - 1
                     ' Tags become the part count AddPartNodesToSideNode stored; the first side
                     ' holds one part node less.
-                    TombstoneTreeView.Nodes(index).Tag = CType(TombstoneTreeView.Nodes(index).Nodes.Count, Integer) + If(index = 0, 1, 0)
+                    TombstoneTreeView.Nodes(index).Tag = TombstoneTreeView.Nodes(index).Nodes.Count + If(index = 0, 1, 0)
                 Next
             End If
             ResetTombstone.Enabled = True
@@ -1276,7 +1274,7 @@ Public Class TombstoneForm
     ''' </summary>
     Private Sub PopulateFixtureTree()
 
-        Dim simulation As Esprit.Simulation = CType(CType(Connect.AddInApp.espApplication, Esprit.IDualApplication).Document, Esprit.IDualDocument).Simulation
+        Dim simulation As Esprit.Simulation = Connect.AddInApp.espApplication.Document.Simulation
         Dim OldFixtureTree As New TreeView
         If File.Exists(tmpTombFixtureFile) Then
             LoadFixtureTreeFromXML(OldFixtureTree, tmpTombFixtureFile)
