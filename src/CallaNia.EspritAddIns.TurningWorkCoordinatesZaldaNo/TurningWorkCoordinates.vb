@@ -59,7 +59,7 @@ Public Class TurningWorkCoordinates
     ''' </summary>
     Private Function PartStockLengthOffset() As Double
         Dim negative As Boolean = If(Zrev(1) = 0, SpindleOrientation(1) <= 1, SpindleOrientation(1) = 0 OrElse SpindleOrientation(1) = 3)
-        Return If(negative, -1, 1) * CType(Document.LatheMachineSetup, Esprit.ILatheMachineSetup).PartStockLength
+        Return If(negative, -1, 1) * Document.LatheMachineSetup.PartStockLength
     End Function
 
     ''' <summary>

@@ -265,12 +265,12 @@ Friend Class TurningWC_form
 
             ' This compares the old Zoff(2), before it is overwritten below. Example: a stock
             ' length of 100 with PosN -1 prompts only if the old offset was -100.
-            If AnnexLibraries.EspritAnnex.SystemToleranceProvider.EqualWithinTolerance(Zoff(2), PosN * CType(Document.LatheMachineSetup, Esprit.ILatheMachineSetup).PartStockLength) Then
+            If AnnexLibraries.EspritAnnex.SystemToleranceProvider.EqualWithinTolerance(Zoff(2), PosN * Document.LatheMachineSetup.PartStockLength) Then
                 Dim dr As DialogResult = MessageBox.Show(Me, My.Resources.UpdatePartStockLength, My.Resources.UpdatePartStockLengthCaption, MessageBoxButtons.YesNo)
                 If dr = Windows.Forms.DialogResult.Yes Then
                     ' The stock length is kept positive. For example, a new offset of -120 sets
                     ' the length to 120.
-                    CType(Document.LatheMachineSetup, Esprit.ILatheMachineSetup).PartStockLength = Math.Abs(Zoff(0))
+                    Document.LatheMachineSetup.PartStockLength = Math.Abs(Zoff(0))
                     TurningWC.Spindle2ZOffsetFromPartStockLength = True
                 Else
                     TurningWC.Spindle2ZOffsetFromPartStockLength = False
