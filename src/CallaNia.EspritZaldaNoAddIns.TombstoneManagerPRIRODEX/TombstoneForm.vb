@@ -560,11 +560,9 @@ Public Class TombstoneForm
     ''' </summary>
     Private Function CreateWorkPlane(ByVal WCIndex As Integer, ByVal SideIndex As Integer, ByVal PartIndex As Integer, ByVal CurrentAngle As Double, ByVal Xshiftvalue As Double, ByVal Yshiftvalue As Double, ByVal Zshiftvalue As Double, ByVal CurrentWorkCoordinate As Esprit.WorkCoordinate) As Esprit.Plane
         Dim CurrentDoc As Esprit.Document = Connect.AddInApp.espApplication.Document
-        Dim Planename As String = String.Empty
-        Planename = My.Resources.PlaneName
         ' WCIndex is already 1-based, so the first work coordinate shows as WC#1. Side and part
         ' are 0-based and show from 1.
-        Planename = SafeFormat(Planename, "WC#{0}; copied Side#{1}; part#{2}", WCIndex, SideIndex + 1, PartIndex + 1)
+        Dim Planename As String = SafeFormat(My.Resources.PlaneName, "WC#{0}; copied Side#{1}; part#{2}", WCIndex, SideIndex + 1, PartIndex + 1)
         Dim CurrentAngleCos As Double
         Dim CurrentAngleSin As Double
         Dim NewPlane As Esprit.Plane
@@ -638,10 +636,7 @@ Public Class TombstoneForm
         WP.Activate()
 
         ' Create the new work coordinate
-        Dim NewWCName As String = String.Empty
-
-        NewWCName = My.Resources.PlaneName
-        NewWCName = SafeFormat(NewWCName, "WC#{0}; copied Side#{1}; part#{2}", WCIndex, SideIndex + 1, PartIndex + 1)
+        Dim NewWCName As String = SafeFormat(My.Resources.PlaneName, "WC#{0}; copied Side#{1}; part#{2}", WCIndex, SideIndex + 1, PartIndex + 1)
 
         Dim NewWorkCoordinate As Esprit.WorkCoordinate
         NewWorkCoordinate = doc.WorkCoordinates.Add(NewWCName)
@@ -697,9 +692,7 @@ Public Class TombstoneForm
         If NewWorkCoordinate.NumberStandard = 0 Then
             ' This test reads the number stored on the work coordinate, so it also catches the
             ' automatic extended case before the dialog-value tests below.
-            Dim NewWorkCoordinateNumberAdditionalTemp As Integer
-            NewWorkCoordinateNumberAdditionalTemp = NewWorkCoordinate.NumberAdditional
-            CreateWCComment = "G54.1 P" & CType(NewWorkCoordinateNumberAdditionalTemp, String) & " (Extended) " _
+            CreateWCComment = "G54.1 P" & CType(NewWorkCoordinate.NumberAdditional, String) & " (Extended) " _
             & "(Side #" & CType(SideIndex + 1, String) & " Part #" & CType(PartNumber, String) & ")"
 
         ElseIf (StandardNumber >= 54) AndAlso (StandardNumber <= 59) AndAlso (AdditionalNumber = 682) Then
@@ -709,9 +702,7 @@ Public Class TombstoneForm
             CreateWCComment = "G65 P9681 (Macro)" & " (Side #" & CType(SideIndex + 1, String) & " Part #" & CType(PartNumber, String) & ")"
 
         ElseIf (StandardNumber = 54) AndAlso (AdditionalNumber <> 0) Then
-            Dim NewWorkCoordinateNumberAdditionalTemp As Integer
-            NewWorkCoordinateNumberAdditionalTemp = NewWorkCoordinate.NumberAdditional
-            CreateWCComment = "G54.2 P" & CType(NewWorkCoordinateNumberAdditionalTemp, String) & " (Dynamic)" & " (Side #" & CType(SideIndex + 1, String) & " Part #" & CType(PartNumber, String) & ")"
+            CreateWCComment = "G54.2 P" & CType(NewWorkCoordinate.NumberAdditional, String) & " (Dynamic)" & " (Side #" & CType(SideIndex + 1, String) & " Part #" & CType(PartNumber, String) & ")"
 
         ElseIf (StandardNumber = 0) AndAlso (AdditionalNumber = 0) Then
             ' Both dialog numbers 0 reaches here only when a standard number was assigned
@@ -724,18 +715,14 @@ Public Class TombstoneForm
         ElseIf StandardNumber >= 541000 Then
             'solve everything in cases where there is the G54.1 P system.
             If AdditionalNumber = 9681 Then
-                Dim NewWorkCoordinateNumberAdditionalTemp As Integer
                 ' Standard numbers from 541000 up carry the G54.1 P value as an offset. Worked
                 ' example: 541005 gives P5.
-                NewWorkCoordinateNumberAdditionalTemp = NewWorkCoordinate.NumberStandard - 541000
-                CreateWCComment = "G54.1 P" & CType(NewWorkCoordinateNumberAdditionalTemp, String) _
+                CreateWCComment = "G54.1 P" & CType(NewWorkCoordinate.NumberStandard - 541000, String) _
                 & " // G65 P9681 (Extended-Macro)" & " (Side #" & CType(SideIndex + 1, String) _
                 & " Part #" & CType(PartNumber, String) & ")"
             End If
             If AdditionalNumber = 682 Then
-                Dim NewWorkCoordinateNumberAdditionalTemp As Integer
-                NewWorkCoordinateNumberAdditionalTemp = NewWorkCoordinate.NumberStandard - 541000
-                CreateWCComment = "G54.1 P" & CType(NewWorkCoordinateNumberAdditionalTemp, String) _
+                CreateWCComment = "G54.1 P" & CType(NewWorkCoordinate.NumberStandard - 541000, String) _
                 & " // G68.2 (Extended-Tilted Plane)" & " (Side #" & CType(SideIndex + 1, String) _
                 & " Part #" & CType(PartNumber, String) & ")"
             End If
@@ -743,12 +730,8 @@ Public Class TombstoneForm
             ' an offset. Worked example: 5423 gives P3. If standard is 541000 or more and
             ' additional matches none of these, the comment stays Nothing.
             If AdditionalNumber > 5420 AndAlso AdditionalNumber <> 682 AndAlso AdditionalNumber <> 9681 Then
-                Dim NewWorkCoordinateNumberStandardTemp As Integer
-                Dim NewWorkCoordinateNumberAdditionalTemp As Integer
-                NewWorkCoordinateNumberStandardTemp = NewWorkCoordinate.NumberStandard - 541000
-                NewWorkCoordinateNumberAdditionalTemp = NewWorkCoordinate.NumberAdditional - 5420
-                CreateWCComment = "G54.1 P" & CType(NewWorkCoordinateNumberStandardTemp, String) _
-                & " // G54.2 P" & CType(NewWorkCoordinateNumberAdditionalTemp, String) _
+                CreateWCComment = "G54.1 P" & CType(NewWorkCoordinate.NumberStandard - 541000, String) _
+                & " // G54.2 P" & CType(NewWorkCoordinate.NumberAdditional - 5420, String) _
                 & " (Extended-Dynamic)" & " (Side #" & CType(SideIndex + 1, String) _
                 & " Part #" & CType(PartNumber, String) & ")"
             End If
@@ -1068,9 +1051,9 @@ Public Class TombstoneForm
             Return
         End If
 
-        Dim SaveFileDialog1 As New SaveFileDialog
+        Dim SaveXmlFileDialog As New SaveFileDialog
 
-        With SaveFileDialog1
+        With SaveXmlFileDialog
             .AddExtension = True
             .FileName = String.Empty
             .Filter = My.Resources.FileDialogXMLFilesFilter & " (*.xml)|*.xml"
@@ -1080,7 +1063,7 @@ Public Class TombstoneForm
                 TreeViewDataAccess.SaveTreeViewData(TombstoneTreeView, .FileName)
             End If
         End With
-        SaveFileDialog1.Dispose()
+        SaveXmlFileDialog.Dispose()
     End Sub
 
     Private Sub OpenXMLButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenXMLButton.Click
